@@ -1,0 +1,46 @@
+using System;
+using System.Xml;
+using SSWI2.Config;
+namespace SSWI2.RequestHandlers
+{
+	/// <summary>
+	/// Summary description for UnPinFileRequestHanlder.
+	/// </summary>
+	public class UnPinFileRequestHanlder : IRequestHandler
+	{
+		public UnPinFileRequestHanlder()
+		{
+		}
+
+		#region IRequestHandler Members
+		public string Handle(XmlElement ele, SSWIConfig conf) 
+		{
+			string resp = "";
+
+			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			string itemPath = ele.SelectNodes("Value")[3].InnerText;
+			string result = "";
+			if(itemPath.IndexOf(";")!=-1)
+			{
+				for(int i=0;i<itemPath.Split(';').Length;i++)
+				{
+					result = vssAccess.unpin(itemPath.Split(';')[i]);
+					if(!result.Equals(""))
+						break;
+				}
+			}
+			else
+				result = vssAccess.unpin(itemPath);
+
+			LoginHandler.logout(vssAccess);
+
+			if(result.Equals(""))
+				resp = ResponseWriter.writeResponse( "UNPINITEM", false, "", new string[] { "true" } );
+			else
+				resp = ResponseWriter.writeResponse( "UNPINITEM", true, result, new string[] { "" } );
+			return resp;		
+		}
+
+		#endregion
+	}
+}

@@ -1,0 +1,35 @@
+using System;
+using System.Xml;
+using SSWI2.Config;
+namespace SSWI2.RequestHandlers
+{
+	/// <summary>
+	/// Summary description for UndoCheckOutHandler.
+	/// </summary>
+	public class UndoCheckOutHandler : IRequestHandler
+	{
+		public UndoCheckOutHandler()
+		{
+		}
+
+		#region IRequestHandler Members
+		public string Handle(XmlElement ele, SSWIConfig conf) 
+		{
+			string resp = "";
+
+			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			string itemPath = ele.SelectNodes("Value")[3].InnerText;
+			string result = "";
+			for(int i=0;i<itemPath.Split('|').Length;i++)
+			{
+				result = vssAccess.UnCheckOutItem(itemPath.Split('|')[i].ToString(), "" , 0);
+			}
+
+			resp = ResponseWriter.writeResponse("UNDOCHECKOUT",false,"",new string[]{"OK"});
+			LoginHandler.logout(vssAccess);
+			return resp;
+		}
+
+		#endregion
+	}
+}

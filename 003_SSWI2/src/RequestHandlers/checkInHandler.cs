@@ -1,0 +1,75 @@
+using System;
+using SSWI2.Config;
+using System.Xml;
+using VssFunctions;
+using System.IO;
+
+namespace SSWI2.RequestHandlers
+{
+    /// <summary>
+    /// Checks in every uploaded file under the token folder to the matching repository path,
+    /// keeping the local subfolder layout.
+    /// </summary>
+    public class checkInHandler : IRequestHandler
+    {
+        public string Handle(XmlElement ele, SSWIConfig conf)
+        {
+            string msg = "";
+            //Connect to VSS
+            LANLENORFunctions vss = LoginHandler.login(conf, ele);
+
+            //Get Values
+            string path = ele.SelectNodes("Value")[3].InnerText;
+            string token = ele.SelectNodes("Value")[4].InnerText;
+            Boolean keepCheckedOut = Boolean.Parse(ele.SelectNodes("Value")[5].InnerText);
+            Boolean checkSubfolders = Boolean.Parse(ele.SelectNodes("Value")[6].InnerText);
+            string comment = ele.SelectNodes("Value")[7].InnerText;
+            // The flag values are added, so each flag must be a distinct bit.
+            long ivssflags=SharedFunctions.IVSSFlags().FlagRecursiveYes()+SharedFunctions.IVSSFlags().FlagForceDirNo();
+
+            DirectoryInfo di = new DirectoryInfo(SharedFunctions.getTempDirectoryWithToken(LoginHandler.getUsername(conf, ele),token));
+            if (!isUnderFolder(di.FullName, SharedFunctions.getTempDirectory(LoginHandler.getUsername(conf, ele))))
+            {
+                LoginHandler.logout(vss);
+                // This handler reports under the ADDFILES response name.
+                return ResponseWriter.writeResponse("ADDFILES", true, "Invalid folder", "");
+            }
+            addRecursive(di, vss, path, ref comment, (int)ivssflags);
+            try
+            {
+                vss.clearFolder(di.FullName, false);
+            }
+            catch (Exception)
+            {
+            }
+            LoginHandler.logout(vss);
+            msg = ResponseWriter.writeResponse("ADDFILES", false, "", "true");
+            return msg;
+        }
+
+
+        private static bool isUnderFolder(string dir, string baseDir)
+        {
+            string full = Path.GetFullPath(dir).TrimEnd('\\', '/') + Path.DirectorySeparatorChar;
+            string root = Path.GetFullPath(baseDir).TrimEnd('\\', '/') + Path.DirectorySeparatorChar;
+            return full.StartsWith(root, StringComparison.OrdinalIgnoreCase);
+        }
+
+        /// <summary>
+        /// Comment is passed by reference, so a change CheckInItem makes to it carries to the
+        /// following files.
+        /// </summary>
+        private void addRecursive(DirectoryInfo rootDir, LANLENORFunctions vss, string path, ref string comment,  int flags)
+        {
+
+            foreach (FileInfo f in rootDir.GetFiles())
+            {
+                vss.CheckInItem(path + "/" + f.Name, f.FullName, ref comment, flags);
+            }
+            foreach (DirectoryInfo d in rootDir.GetDirectories())
+            {
+                addRecursive(d, vss, path + "/" + d.Name, ref comment, flags);
+            }
+        }
+    }
+}

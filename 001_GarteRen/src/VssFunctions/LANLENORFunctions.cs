@@ -1080,8 +1080,9 @@ namespace VssFunctions
 				// If the project is already the further up - the root - then don't go any higher
 				if(VSS_Item.Spec.Equals(proj_Root))
 				{
-					// The root's spec is prepended once, and nulling the item ends the loop.
-					FullPath = VSS_Item.Spec + FullPath;
+					// The root's spec is prepended once in place of the "/" that the step below
+					// added for the root's empty name, and nulling the item ends the loop.
+					FullPath = VSS_Item.Spec + FullPath.Substring(1);
 					VSS_Item = null;
 				}
 				else
@@ -1094,8 +1095,9 @@ namespace VssFunctions
 			}
 			while( VSS_Item != null);
 
-			// The result always ends with "/", so callers can append a file name directly.
-			return FullPath + "/";
+			// The result always ends with "/" ("$/A/", or "$/" in the root), so callers can
+			// append a file name directly.
+			return FullPath;
 		}
 
 

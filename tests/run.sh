@@ -1,0 +1,19 @@
+#!/usr/bin/env bash
+# Builds everything and runs every test assembly under Mono; ends with "P passed, F failed".
+set -u
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+dotnet build SSWI.slnx -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
+runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+passed=0 failed=0 status=0
+for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+  out=$(mono --debug "$runner" "$dll" 2>&1) || status=1
+  echo "$out"
+  line=$(echo "$out" | grep -E 'Total: [0-9]+' | tail -n 1)
+  [ -n "$line" ] || { failed=$((failed + 1)); status=1; continue; }
+  total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
+  bad=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+), Failed: ([0-9]+).*/\1 \2/' | awk '{print $1 + $2}')
+  passed=$((passed + total - bad)) failed=$((failed + bad))
+done
+echo "$passed passed, $failed failed"
+exit $status

@@ -282,6 +282,12 @@ namespace SSWI2
 									writer.WriteLine( reqH.Handle( ele, conf ) );
 								}
 									break;
+								case "VIEWITEM":
+								{
+									IRequestHandler reqH = new ViewFileHandler();
+									writer.WriteLine( reqH.Handle( ele, conf ) );
+								}
+									break;
 								default:
 									writer.WriteLine( ResponseWriter.writeResponse( "NOSUCHACTION", true, String.Format("This SSWI Server does not support the action : {0}",ele.SelectSingleNode("Action").InnerText.ToUpper()), new string[] { "" } ) );
 									break;

@@ -66,7 +66,6 @@ namespace SSWI2.RequestHandlers
             if (isFile)	//if it is a regular file
             {
                 string vssTempDir = tempDir + vsspath.Substring(vsspath.LastIndexOf("/") + 1);
-                tempDir = vssTempDir;
 
                 if (recursive)
                 {
@@ -98,6 +97,7 @@ namespace SSWI2.RequestHandlers
                 {
                     vss.GetVersionByLabel(vsspath, label, vssTempDir, (int) latestFlags, recursive);
                 }
+                vsspath = vsspath.Substring(0, vsspath.LastIndexOf("/"));
             }
             else if (vsspath.IndexOf(';') == -1)	//else if its a dir and not multiple dirs
             {

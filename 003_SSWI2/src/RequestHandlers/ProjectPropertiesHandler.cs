@@ -33,11 +33,11 @@ namespace SSWI2.RequestHandlers
                 {
                     if (items[i,1] == "0")
                     {
-                        numFiles++;
+                        numDirs++;
                     }
                     else
                     {
-                        numDirs++;
+                        numFiles++;
                     }
                 }
             }

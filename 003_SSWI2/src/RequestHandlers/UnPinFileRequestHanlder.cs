@@ -24,13 +24,11 @@ namespace SSWI2.RequestHandlers
 			{
 				for(int i=0;i<itemPath.Split(';').Length;i++)
 				{
-					result = vssAccess.unpin(itemPath.Split(';')[i]);
-					if(!result.Equals(""))
-						break;
+					vssAccess.unpin(itemPath.Split(';')[i]);
 				}
 			}
 			else
-				result = vssAccess.unpin(itemPath);
+				vssAccess.unpin(itemPath);
 
 			LoginHandler.logout(vssAccess);
 

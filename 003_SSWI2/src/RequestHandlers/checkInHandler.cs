@@ -26,6 +26,8 @@ namespace SSWI2.RequestHandlers
             string comment = ele.SelectNodes("Value")[7].InnerText;
             // The flag values are added, so each flag must be a distinct bit.
             long ivssflags=SharedFunctions.IVSSFlags().FlagRecursiveYes()+SharedFunctions.IVSSFlags().FlagForceDirNo();
+            if (keepCheckedOut)
+                ivssflags += SharedFunctions.IVSSFlags().FlagKeepCheckedOutYes();
 
             DirectoryInfo di = new DirectoryInfo(SharedFunctions.getTempDirectoryWithToken(LoginHandler.getUsername(conf, ele),token));
             if (!isUnderFolder(di.FullName, SharedFunctions.getTempDirectory(LoginHandler.getUsername(conf, ele))))

@@ -2,11 +2,11 @@
 # Serves the built web folder (build/Web) on 127.0.0.1: nginx passes every request by FastCGI to
 # Debian's fastcgi-mono-server4. "bash 003_SSWI2/host.sh" runs until Ctrl-C; "... host.sh stop"
 # stops a host started elsewhere. SSWI_PORT (default 8080) and SSWI_FASTCGI_PORT (default 9000)
-# set the ports.
+# set the ports, SSWI_WEB another web folder (its parent holds SSWIConfig.xml).
 set -u
 root=$(cd "$(dirname "$0")/.." && pwd)
-web="$root/build/Web"
-run="$root/build/host"
+web=${SSWI_WEB:-$root/build/Web}
+run="$(dirname "$web")/host"
 port=${SSWI_PORT:-8080}
 fcgi=${SSWI_FASTCGI_PORT:-9000}
 

@@ -2,12 +2,16 @@
 # Builds everything and runs every test assembly under Mono; ends with "P passed, F failed".
 set -u
 cd "$(dirname "$0")/.."
+# The server manager's tests open windows: without a display they run under Xvfb.
+if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then exec xvfb-run -a bash "$0" "$@"; fi
 export MONO_IOMAP=all
 dotnet build SSWI.slnx -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 passed=0 failed=0 status=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
-  out=$(mono --debug "$runner" "$dll" 2>&1) || status=1
+  # A test project that carries its own copy of the runner runs from it (its folder is the install folder).
+  run="$runner"; [ -f "$(dirname "$dll")/xunit.console.exe" ] && run="$(dirname "$dll")/xunit.console.exe"
+  out=$(mono --debug "$run" "$dll" 2>&1) || status=1
   echo "$out"
   line=$(echo "$out" | grep -E 'Total: [0-9]+' | tail -n 1)
   [ -n "$line" ] || { failed=$((failed + 1)); status=1; continue; }

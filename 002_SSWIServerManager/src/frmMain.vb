@@ -138,8 +138,8 @@ Public Class frmMain
         For Each repos As SSWIRepository In config._repositories
             Dim pSec As New setPerm
             Try
-                pSec.CreateDir(repos._name, "EVERYONE")
-                setChildPermissions(repos._path, "EVERYONE")
+                pSec.CreateDir(New FileInfo(repos._path).DirectoryName, "EVERYONE")
+                setChildPermissions(New FileInfo(repos._path).DirectoryName, "EVERYONE")
             Catch ex As Exception
 
             End Try
@@ -420,7 +420,7 @@ Public Class frmMain
         Dim web As New Xml.XmlDocument
         web.XmlResolver = Nothing
         Try
-            web.Load(New FileInfo(Application.ExecutablePath).Directory.FullName & "\web\web.config")
+            web.Load(New FileInfo(Application.ExecutablePath).Directory.FullName & "\Web\web.config")
         Catch ex As Exception
             MsgBox("Unable to detect SSWI server configuration file, Please contact Technical Support", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Critical, "ERROR...")
             Exit Sub
@@ -437,7 +437,7 @@ Public Class frmMain
         End If
         node.Attributes("password").Value = txtAuthPassword.Text
 
-        web.Save(New FileInfo(Application.ExecutablePath).Directory.FullName & "\web\web.config")
+        web.Save(New FileInfo(Application.ExecutablePath).Directory.FullName & "\Web\web.config")
         ' Cleared after saving so Close does not ask to save the same values again.
         blnAuthDataChanged = False
     End Sub

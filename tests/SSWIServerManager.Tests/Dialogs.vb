@@ -1,5 +1,8 @@
 Imports System.Linq
 
+' The windows, the install folder and the environment are shared: the tests take turns.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Answers the modal dialogs (message boxes too) that open while a step runs: under Xvfb they
 ''' block until something closes them.

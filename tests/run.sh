@@ -11,7 +11,7 @@ passed=0 failed=0 status=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   # A test project that carries its own copy of the runner runs from it (its folder is the install folder).
   run="$runner"; [ -f "$(dirname "$dll")/xunit.console.exe" ] && run="$(dirname "$dll")/xunit.console.exe"
-  out=$(mono --debug "$run" "$dll" 2>&1) || status=1
+  out=$(timeout 900 mono --debug "$run" "$dll" -noappdomain 2>&1) || status=1
   echo "$out"
   line=$(echo "$out" | grep -E 'Total: [0-9]+' | tail -n 1)
   [ -n "$line" ] || { failed=$((failed + 1)); status=1; continue; }

@@ -23,7 +23,7 @@ namespace SSWI2.Tests
 
 		public Host()
 		{
-			repository = AppDomain.CurrentDomain.BaseDirectory;
+			repository = Path.GetDirectoryName(typeof(Host).Assembly.Location);
 			while (!File.Exists(Path.Combine(repository, "SSWI.slnx")))
 				repository = Path.GetDirectoryName(repository.TrimEnd('/'));
 			Copy(Path.Combine(repository, "build/Web"), Path.Combine(Api.Folder, "Web"));

@@ -14,7 +14,7 @@ Public Class Installation
 
     ''' <summary>IIS with the sites given as (id, ServerComment) pairs; Nothing given, the stand-in's fresh one.</summary>
     Public Sub New(Optional ByVal sites As String() = Nothing)
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim root As String = Path.GetDirectoryName(GetType(Installation).Assembly.Location)
         Do Until File.Exists(Path.Combine(root, "SSWI.slnx"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         Loop

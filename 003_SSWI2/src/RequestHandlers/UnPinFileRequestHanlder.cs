@@ -20,6 +20,7 @@ namespace SSWI2.RequestHandlers
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
 			string itemPath = ele.SelectNodes("Value")[3].InnerText;
 			string result = "";
+			// unpin answers the latest version number when it succeeds and throws when it fails.
 			if(itemPath.IndexOf(";")!=-1)
 			{
 				for(int i=0;i<itemPath.Split(';').Length;i++)

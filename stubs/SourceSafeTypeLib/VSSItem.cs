@@ -54,8 +54,7 @@ namespace SourceSafeTypeLib
 			{
 				if (parent == null)
 					throw new COMException("The root project can't be renamed");
-				if (parent.Find(value) != null)
-					throw new COMException("An item with the name " + value + " already exists");
+				parent.RefuseTaken(value);
 				string old = node.Name;
 				node.Name = value;
 				parent.Record("Renamed " + old + " to " + value, "");
@@ -235,8 +234,7 @@ namespace SourceSafeTypeLib
 		{
 			if (node.Type != 0)
 				throw new COMException(Spec + " is not a project");
-			if (Find(name) != null)
-				throw new COMException("An item with the name " + name + " already exists");
+			RefuseTaken(name);
 			return db.store.NewNode(type, name);
 		}
 
@@ -250,20 +248,21 @@ namespace SourceSafeTypeLib
 			return item;
 		}
 
-		/// <summary>The live child of that name, or null.</summary>
-		private Entry Find(string name)
+		/// <summary>Throws when a live child of this project already has the name.</summary>
+		private void RefuseTaken(string name)
 		{
-			return node.Children.Find(e => !e.Deleted && string.Equals(db.store.Get(e.NodeId).Name, name, StringComparison.OrdinalIgnoreCase));
+			if (node.Children.Exists(e => !e.Deleted && string.Equals(db.store.Get(e.NodeId).Name, name, StringComparison.OrdinalIgnoreCase)))
+				throw new COMException("An item with the name " + name + " already exists");
 		}
 
 		/// <summary>Adds a history entry with the next version number and saves the database.</summary>
-		private VersionRecord Record(string action, string comment)
+		private void Record(string action, string comment, string label = "", string labelComment = "")
 		{
 			VersionRecord last = node.Versions.LastOrDefault();
-			return Record(action, comment, last == null ? 0 : last.Content, last == null ? DateTime.MinValue : last.Modified);
+			Record(action, comment, last == null ? 0 : last.Content, last == null ? DateTime.MinValue : last.Modified, label, labelComment);
 		}
 
-		private VersionRecord Record(string action, string comment, int content, DateTime modified)
+		private void Record(string action, string comment, int content, DateTime modified, string label = "", string labelComment = "")
 		{
 			VersionRecord record = new VersionRecord
 			{
@@ -273,14 +272,13 @@ namespace SourceSafeTypeLib
 				User = db.user.Name,
 				Date = DateTime.Now,
 				Comment = comment ?? "",
-				Label = "",
-				LabelComment = "",
+				Label = label ?? "",
+				LabelComment = labelComment ?? "",
 				Content = content,
 				Modified = modified
 			};
 			node.Versions.Add(record);
 			db.Save();
-			return record;
 		}
 
 		public void Checkout(string Comment, string Local, int Flags)
@@ -374,17 +372,13 @@ namespace SourceSafeTypeLib
 
 		public void Label(string Label, string Comment)
 		{
-			VersionRecord record = Record("Labeled", "");
-			record.Label = Label ?? "";
-			record.LabelComment = Comment ?? "";
-			db.Save();
+			Record("Labeled", "", Label, Comment);
 		}
 
 		public void Move(VSSItem Project)
 		{
 			VSSItem from = parent;
-			if (Project.Find(Name) != null)
-				throw new COMException("An item with the name " + Name + " already exists");
+			Project.RefuseTaken(Name);
 			from.node.Children.Remove(entry);
 			Project.node.Children.Add(entry);
 			node.ParentId = Project.node.Id;
@@ -402,8 +396,7 @@ namespace SourceSafeTypeLib
 			Entry held = node.Children.Find(e => e.NodeId == Item.node.Id && !e.Deleted);
 			if (held == null)
 			{
-				if (Find(Item.Name) != null)
-					throw new COMException("An item with the name " + Item.Name + " already exists");
+				RefuseTaken(Item.Name);
 				node.Children.Add(new Entry { NodeId = Item.node.Id, Added = ++db.store.Stamp });
 				Record("Shared " + Item.Name, Comment);
 				return;

@@ -4,7 +4,8 @@ set -u
 cd "$(dirname "$0")/.."
 # The server manager's tests open windows: without a display they run under Xvfb.
 if [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null; then exec xvfb-run -a bash "$0" "$@"; fi
-export MONO_IOMAP=all
+# The forms ask for Tahoma: fonts.conf lets fontconfig find the one of fonts-wine.
+export MONO_IOMAP=all FONTCONFIG_FILE="$PWD/002_SSWIServerManager/fonts.conf"
 dotnet build SSWI.slnx -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 passed=0 failed=0 status=0

@@ -62,12 +62,14 @@ Public Class SSWIInstaller
                 MsgBox("Unable to detect a running Web Site." & vbCrLf & _
                         "Please ensure IIS is running and a Web Site is started.", MsgBoxStyle.Critical, "Error...")
                 Me.Rollback(stateSaver)
+                Return
             ElseIf Me.getWebCount() > 1 Then
                 Dim frmSite As New frmSelectSite
                 If frmSite.ShowDialog() = DialogResult.OK Then
                     SiteID = frmSite.SelectedSite
                 Else
                     Me.Rollback(stateSaver)
+                    Return
                 End If
             Else
                 ' With exactly one site, the first IIsWebServer entry is used (index is 1-based).

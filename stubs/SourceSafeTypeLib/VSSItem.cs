@@ -378,6 +378,9 @@ namespace SourceSafeTypeLib
 		public void Move(VSSItem Project)
 		{
 			VSSItem from = parent;
+			for (VSSItem above = Project; above != null; above = above.parent)
+				if (above.node.Id == node.Id)
+					throw new COMException("A project can't be moved into itself");
 			Project.RefuseTaken(Name);
 			from.node.Children.Remove(entry);
 			Project.node.Children.Add(entry);
@@ -389,12 +392,12 @@ namespace SourceSafeTypeLib
 
 		/// <summary>
 		/// Shares the item into this project; a version of a file that already stands here pins
-		/// it at that version, and its latest version unpins it.
+		/// it at that version, and its latest version unpins it. The item itself is refused there.
 		/// </summary>
 		public void Share(VSSItem Item, string Comment, int Flags)
 		{
 			Entry held = node.Children.Find(e => e.NodeId == Item.node.Id && !e.Deleted);
-			if (held == null)
+			if (held == null || Item.asOf == long.MaxValue)
 			{
 				RefuseTaken(Item.Name);
 				node.Children.Add(new Entry { NodeId = Item.node.Id, Added = ++db.store.Stamp });

@@ -71,5 +71,23 @@ namespace GarteRen.Tests
 			Assert.Equal(new[] { "f.txt" }, Array.ConvertAll(Directory.GetFiles(db.Under("old")), Path.GetFileName));
 			Assert.Equal("f1", File.ReadAllText(db.Under("old/f.txt")));
 		}
+
+		[Fact]
+		public void SharingAnItemWhereItStandsAndMovingAProjectIntoItselfAreRefused()
+		{
+			vss.CreateProject("$/C/S", "");
+			vss.CreateProject("$/E", "");
+			vss.AddItem("$/C", db.Local("p.txt", "p"), "", 0);
+			Assert.Equal("", vss.ShareItem("$/E", "$/C/p.txt", "", 0));
+			string[,] before, after;
+			vss.GetHistory(out before, "$/E", 0);
+			Assert.NotEqual("", vss.ShareItem("$/E", "$/C/p.txt", "", 0));
+			vss.GetHistory(out after, "$/E", 0);
+			Assert.Equal(before, after);
+			Assert.NotEqual("", vss.MoveProject("$/C", "$/C/S"));
+			Assert.NotEqual("", vss.MoveProject("$/C", "$/C"));
+			string[] data = null;
+			Assert.Equal("", vss.GetItemData("$/C/S", 0, false, ref data, db.Folder));
+		}
 	}
 }

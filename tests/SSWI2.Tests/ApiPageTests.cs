@@ -142,5 +142,17 @@ namespace SSWI2.Tests
 			host.Api.AddFile();
 			Assert.Contains("<ACTION>VIEWITEM</ACTION><VALUE>true</VALUE><ISERROR>False</ISERROR>", host.Post(Host.Request("VIEWITEM", "Main", "Admin", "", "$/A/f.txt")));
 		}
+
+		[Fact]
+		public void AZipOfSomeMegabytesUploadsAndAdds()
+		{
+			host.Evaluation(15, "<VALUE>OK</VALUE>");
+			host.Api.Vss().CreateProject("$/Big", "");
+			byte[] random = new byte[3 << 20];
+			new Random(1).NextBytes(random);
+			Response upload = new Response(host.Post(Host.Request("UPLOADZIP", "Main", "Admin", "", "$/Big", Api.Zip("big.txt", Convert.ToBase64String(random)))));
+			Assert.False(upload.IsError, upload.ErrorMessage);
+			Assert.Contains("<VALUE>true</VALUE>", host.Post(Host.Request("ADDFILES", "Main", "Admin", "", "$/Big", upload.Values[0], "")));
+		}
 	}
 }

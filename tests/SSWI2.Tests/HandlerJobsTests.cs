@@ -115,6 +115,8 @@ namespace SSWI2.Tests
 			Response reply = api.Send(new GetLatestVersionHandler(), "GETLATESTVERSION", "$/A/f.txt", "true", "false", "false", "true", "false", "0", "", "0");
 			string record = Response.Records(reply.Values[1]).Single();
 			Assert.Equal(new[] { "$/A/f.txt", "2" }, new[] { Response.Field(record, "PATH"), Response.Field(record, "VERSION") });
+			foreach (string[] missing in new[] { new[] { "$/A/h.txt", "", "0" }, new[] { "$/A/f.txt", "L9", "0" }, new[] { "$/A/f.txt", "", "9" } })
+				Assert.Equal(new[] { "0", "" }, api.Send(new GetLatestVersionHandler(), "GETLATESTVERSION", missing[0], "true", "false", "false", "true", "false", "0", missing[1], missing[2]).Values);
 		}
 
 		System.Collections.Generic.Dictionary<string, string> Get(string path, string isFile, string label, string version)
@@ -158,6 +160,17 @@ namespace SSWI2.Tests
 			Assert.Equal("", api.Send(new CheckedOutListHandler(), "GETCHECKEDOUTLIST", "$/", "true").Values[0]);
 			CheckOutAndIn("three", false);
 			Assert.Equal("", api.Send(new CheckedOutListHandler(), "GETCHECKEDOUTLIST", "$/A", "false").Values[0]);
+		}
+
+		[Fact]
+		public void AFileAnotherUserHoldsShowsTheirFolderAndIsNotCheckedOutAgain()
+		{
+			api.AddFile();
+			Response guest = api.SendAs(new checkOutHandler(), "Guest", "", "CHECKOUT", "$/A/f.txt", "/home/guest/w", "false", "false", "true", "false", "false", "1");
+			Assert.False(guest.IsError, guest.ErrorMessage);
+			Response file = api.Send(new FilePropertiesHandler(), "FILEPROPERTIESDATA", "$/A/f.txt");
+			Assert.Equal(new[] { "Guest", "/home/guest/w/f.txt" }, file.Values.Skip(5));
+			Assert.Equal(new[] { "0", "" }, api.Send(new checkOutHandler(), "CHECKOUT", "$/A/f.txt", "C:\\work", "false", "false", "true", "true", "false", "1").Values);
 		}
 
 		[Fact]

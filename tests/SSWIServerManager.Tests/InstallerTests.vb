@@ -59,13 +59,17 @@ Public Class InstallerTests
     End Sub
 
     <Fact>
-    Public Sub WithNoSiteTheInstallerSaysSoAndRollsBack()
+    Public Sub WithNoSiteOrNoneChosenTheInstallerSaysSoOnceAndInstallsNothing()
         Using install As New Installation(New String() {})
-            Dim captions As List(Of String) = Nothing
-            OnUiThread(Sub() captions = install.Install(Press("OK"), Press("OK")))
-            Assert.Equal("Error...", captions(0))
+            OnUiThread(Sub() Assert.Equal(New String() {"Error..."}, install.Install(Press("OK"))))
             Assert.False(File.Exists(Path.Combine(install.Folder, "SSWIConfig.xml")))
             Assert.Empty(install.Managers())
+        End Using
+        Using install As New Installation(New String() {"1", "Default Web Site", "2", "Intranet"})
+            OnUiThread(Sub() Assert.Equal(New String() {"Select a Web Site."}, install.Install(Press("Cancel"))))
+            Assert.Null(install.VirtualFolder("1"))
+            Assert.Null(install.VirtualFolder("2"))
+            Assert.False(File.Exists(Path.Combine(install.Folder, "SSWIConfig.xml")))
         End Using
     End Sub
 

@@ -45,11 +45,12 @@ namespace SSWI2.RequestHandlers
             // so clients must accept both lengths.
             if (itemData[6] != null)
             {
-                data.Add(itemData[6].ToString());
+                string user = itemData[6].ToString();
+                data.Add(user);
                 string folder = itemData[4].ToString();
-                if (folder.ToLower().StartsWith(SharedFunctions.getTempDirectory(LoginHandler.getUsername(conf, ele)).ToLower()))
+                if (folder.ToLower().StartsWith(SharedFunctions.getTempDirectory(user).ToLower()))
                 {
-                    data.Add(SharedFunctions.transformWorkingFolder(folder, LoginHandler.getUsername(conf, ele)));
+                    data.Add(SharedFunctions.transformWorkingFolder(folder, user));
                 }
                 else
                 {

@@ -41,6 +41,7 @@ namespace SSWI2.RequestHandlers
 
             //generate temp dir
             string tempDir = SharedFunctions.getTempDirectoryWithToken(username, System.Guid.NewGuid().ToString()) + "\\";
+            Directory.CreateDirectory(tempDir);
 
             //save a copy
             string sendingDir = tempDir;

@@ -54,7 +54,7 @@ namespace SSWI2.RequestHandlers
                 return ResponseWriter.writeResponse("CHECKOUT", true, "Invalid folder", "", "");
             }
             // The working folder is emptied first so the zip holds only this checkout.
-            vss.clearFolder(workingPath, false);
+            vss.clearFolder(workingPath, true);
             long ivssflags = SharedFunctions.IVSSFlags().FlagForceDirYes()+SharedFunctions.IVSSFlags().FlagGetLocalCopyYes();
             if (timeStamp == 0)
             {

@@ -140,6 +140,8 @@ namespace GarteRen.Tests
 			vss.GetCheckedOutFiles("$/A", ref list, db.Folder, "Admin", false);
 			Assert.Equal("f.txt", list[1, 0]);
 			Assert.Equal("$/A", list[1, 11]);
+			db.Open("Admin", "").GetCheckedOutFiles("$/", ref list, db.Under("tmp"), "Admin", false);
+			Assert.Equal(new[] { "f.txt", "$/A" }, new[] { list[1, 0], list[1, 11] });
 
 			vss.AddUser("Bob", "", false);
 			LANLENORFunctions bob = db.Open("Bob", "");

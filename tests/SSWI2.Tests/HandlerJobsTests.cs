@@ -41,7 +41,7 @@ namespace SSWI2.Tests
 		{
 			api.AddFile();
 			string tree = api.Send(new ProjectTreeHandler(), "GETPROJECTTREE", "$/").Values.Single();
-			Assert.Equal(new[] { "A", "/A", "[NOT SET]" }, new[] { Response.Field(tree, "NAME"), Response.Field(tree, "PATH"), Response.Field(tree, "WORKINGFOLDER") });
+			Assert.Equal(new[] { "A", "$/A", "[NOT SET]" }, new[] { Response.Field(tree, "NAME"), Response.Field(tree, "PATH"), Response.Field(tree, "WORKINGFOLDER") });
 			string file = api.Send(new ProjectFileHandler(), "GETPROJECTFILES", "$/A").Values.Single();
 			Assert.Equal(new[] { "f.txt", "$/A/f.txt", "1", "" }, new[] { Response.Field(file, "NAME"), Response.Field(file, "PATH"), Response.Field(file, "VERSION"), Response.Field(file, "PINNED") });
 			string root = api.Send(new ProjectInfoHandler(), "GETROOTFOLDER", "$/A").Values.Single();

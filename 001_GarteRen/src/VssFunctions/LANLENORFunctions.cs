@@ -732,12 +732,9 @@ namespace VssFunctions
 				//10 Pinned value
 				data[i] = "0";
 				i++;
-				//11 Item's parent = PARENT NAME/ ->
+				//11 Item's parent = PARENT NAME/ -> ("$/" for the root)
 				
-				if(VSS_Item.Parent == null)
-					data[i] = "";
-				else
-					data[i] = getFullPath(VSS_Item);
+				data[i] = getFullPath(VSS_Item);
 	
 			}
 			//If an exception occurred return it to the caller
@@ -1036,11 +1033,8 @@ namespace VssFunctions
 						// reach column 11.
 						recordsize = 10;
 						recordsize++;
-						// 11 parent path
-						if(VSS_Project.Parent == null)
-							Children[cnt,recordsize] = "";
-						else
-							Children[cnt,recordsize] = getFullPath(VSS_Project);
+						// 11 parent path ("$/" for the root's children)
+						Children[cnt,recordsize] = getFullPath(VSS_Project);
 						recordsize = 0;
 						cnt ++;
 					}	

@@ -133,14 +133,14 @@ namespace SourceSafeTypeLib
 		}
 
 		/// <summary>
-		/// Finds "$/A/B/f.txt" (with "\\" too, as AddItemEx builds it); empty parts and a leading "$"
+		/// Finds "$/A/B/f.txt"; empty parts and a leading "$"
 		/// are passed over. Deleted items are found only when Deleted is true, and a live item wins
 		/// over a deleted one of its name.
 		/// </summary>
 		public VSSItem get_VSSItem(string Spec, bool Deleted)
 		{
 			VSSItem item = ItemFor(store.Nodes[0]);
-			foreach (string part in (Spec.StartsWith("$") ? Spec.Substring(1) : Spec).Split('/', '\\'))
+			foreach (string part in (Spec.StartsWith("$") ? Spec.Substring(1) : Spec).Split('/'))
 			{
 				if (part == "") continue;
 				Entry found = null;

@@ -45,7 +45,7 @@ namespace GarteRen.Tests
 			Assert.Equal("", vss.SetCurrentProject("$/A"));
 			Assert.Equal("$/A", vss.GetCurrentProject());
 			Assert.NotEqual("", vss.SetCurrentProject("$/Missing"));
-			Assert.Equal(System.Threading.Thread.CurrentPrincipal.Identity.Name, vss.getIdentity());
+			Assert.Equal(System.Security.Principal.WindowsIdentity.GetCurrent().Name, vss.getIdentity());
 			Assert.NotEqual("", vss.disposeObject());
 			Assert.Equal("", vss.CloseDB());
 			Assert.NotEqual("", vss.GetUserName(ref name));
@@ -103,9 +103,13 @@ namespace GarteRen.Tests
 		{
 			Assert.Equal("", vss.CreateProject("$/A/B/C", "levels"));
 			Assert.Equal("", vss.AddItem("$/A/B/C", db.Local("a.txt", "a"), "", 0));
-			vss.AddItemEx("$/A", "\\X\\Y", db.Local("b.txt", "b"), "", 0);
+			Assert.Equal("", vss.AddItemEx("$/A", "\\X\\Y", db.Local("b.txt", "b"), "", 2097152));
 			db.Local("drop\\sub\\c.txt", "c");
-			vss.WriteToFileAndAdd(db.Under("work\\drop"), "$/A", "\\X", "", "sub\\c.txt", new DateTime(2020, 1, 2));
+			Assert.Equal("", vss.WriteToFileAndAdd(db.Under("work\\drop"), "$/A", "\\X", "", "sub\\c.txt", new DateTime(2020, 1, 2)));
+			Assert.NotEqual("", vss.AddItemEx("$/A", "\\X\\Y", db.Local("b.txt", "b"), "", 0));
+			bool binary = false;
+			vss.IsFileBinary("$/A/X/Y/b.txt", ref binary);
+			Assert.True(binary);
 			Assert.NotEqual("", vss.AddItem("$/A/B/C", db.Local("a.txt", "a"), "", 0));
 			Assert.NotEqual("", vss.AddItem("$/Missing", db.Local("a.txt", "a"), "", 0));
 			bool deleted = true;
@@ -140,8 +144,10 @@ namespace GarteRen.Tests
 			vss.GetCheckedOutFiles("$/A", ref list, db.Folder, "Admin", false);
 			Assert.Equal("f.txt", list[1, 0]);
 			Assert.Equal("$/A", list[1, 11]);
-			db.Open("Admin", "").GetCheckedOutFiles("$/", ref list, db.Under("tmp"), "Admin", false);
+			vss.GetCheckedOutFiles("$/", ref list, db.Under("tmp"), "Admin", false);
+			Assert.Equal(2, list.GetLength(0));
 			Assert.Equal(new[] { "f.txt", "$/A" }, new[] { list[1, 0], list[1, 11] });
+			Assert.NotEqual("", vss.GetCheckedOutFiles("$/Missing", ref list, db.Folder, "Admin", false));
 
 			vss.AddUser("Bob", "", false);
 			LANLENORFunctions bob = db.Open("Bob", "");
@@ -167,7 +173,8 @@ namespace GarteRen.Tests
 			string local = db.Under("co\\f.txt");
 			vss.CheckOutItem("$/A/f.txt", local, ref comment, 0);
 			File.WriteAllText(local, "three");
-			vss.WriteToFileAndCheckIn(local, "$/A/f.txt", local, "c3", new DateTime(2021, 1, 1));
+			Assert.Equal("", vss.WriteToFileAndCheckIn(local, "$/A/f.txt", local, "c3", new DateTime(2021, 1, 1)));
+			Assert.NotEqual("", vss.WriteToFileAndCheckIn(local, "$/A/f.txt", local, "c4", new DateTime(2021, 1, 1)));
 			bool different = true;
 			vss.DoItemsDiffer("$/A/f.txt", local, ref different);
 			Assert.False(different);

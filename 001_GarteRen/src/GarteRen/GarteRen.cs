@@ -88,7 +88,7 @@ namespace GarteRen
 
 
         private static Int64 Flag_EOL_CR = 16;
-        private static Int64 Flag_EOL_CRLF = 32;
+        private static Int64 Flag_EOL_CRLF = 48;
         private static Int64 Flag_EOL_LF = 32;
 
         public Int64 FlagEOL_CR()

@@ -47,9 +47,8 @@ namespace VssFunctions
 		/// </summary>
 		public string getIdentity()
 		{
-			// This is the thread principal, which can differ from the process's Windows identity
-			// that writeFile reports.
-			return System.Threading.Thread.CurrentPrincipal.Identity.Name;
+			// The process's Windows identity, as writeFile reports it.
+			return WindowsIdentity.GetCurrent().Name;
 		}
 
 		/// <summary>
@@ -325,9 +324,9 @@ namespace VssFunctions
 			//cant open again.
 			try
 			{
-				// This only drops the reference and does not release the COM object. To release
-				// it, call disposeObject before this, since afterwards there is no reference left
-				// to release.
+				// The COM object is released before the reference is dropped; disposeObject's
+				// error text (nothing to release) is not this call's failure.
+				disposeObject();
 				VSS_Database = null;
 			}
 			catch (Exception ex)
@@ -352,18 +351,18 @@ namespace VssFunctions
 				// creates A under "$", then B under "$/A".
 				string[] folders = (path.Split('/'));
 				string tempProjPath = folders[0];
+				string result = "";
 				for (int i =1; i < folders.Length; i ++)
 				{
 
-					// The overload's error text is discarded, so a level that already exists does
-					// not stop creation of the deeper levels. A path with no '/' creates nothing
-					// and returns "".
-					CreateProject(tempProjPath, folders[i], comment);
+					// Only the deepest level's error text is returned, so a level that already
+					// exists does not stop creation of the deeper levels. A path with no '/'
+					// creates nothing and returns "".
+					result = CreateProject(tempProjPath, folders[i], comment);
 					tempProjPath = tempProjPath + "/" + folders[i];
 				}
 
-				//Return success
-				return "";
+				return result;
 			}
 			catch (Exception ex)
 			{
@@ -804,6 +803,8 @@ namespace VssFunctions
 		/// <returns>Success/Failure message</returns>
         public string GetCheckedOutFiles(string ProjectPath, ref string[,] Children, string tempFolder, string UserName, bool showHiddenFiles)
         {
+            // Each search starts from the empty first row again.
+            checkedOutFiles = new string[1,12];
             // UserName is accepted but not passed on. The recursive search always uses the
             // logged-in user, since status "2" means checked out to the current user.
             return internalGetCheckedOutFiles(ProjectPath, false, ref Children, false, tempFolder, true, showHiddenFiles);
@@ -829,7 +830,9 @@ namespace VssFunctions
 			{
 			    // Only the top call fetches its own children. Recursive calls receive children
 			    // that were already fetched.
-			    GetChildren(ProjectPath, ProjectDeleted, out Children, IncludeDeleted, tempFolder, false, true); 
+			    string result = GetChildren(ProjectPath, ProjectDeleted, out Children, IncludeDeleted, tempFolder, false, true); 
+			    if (result != "")
+			        return result;
 			}
 
 			for (int i = 0; i <= Children.GetUpperBound(0); i ++)
@@ -1630,7 +1633,9 @@ namespace VssFunctions
 						if (subItems.Type != (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE) 
 						{
 							//recursive call with project item and new local folder to GetVersionByLabel. 
-							GetVersionByLabel(subItems.Spec, Label, LocalPath + "\\" + subItems.Spec.Substring(subItems.Spec.LastIndexOf("/"))  , Flags, recursive);
+							string result = GetVersionByLabel(subItems.Spec, Label, LocalPath + "\\" + subItems.Spec.Substring(subItems.Spec.LastIndexOf("/"))  , Flags, recursive);
+							if (result != "")
+								return result;
 						}
 					}
 				}
@@ -2033,8 +2038,9 @@ namespace VssFunctions
 		/// <returns>String description of exception or empty string</returns>
 		public string OpenDB(string UserName, string PassWord, string Path)
 		{
-			// A new COM instance is made on every call, and any earlier one is dropped without
-			// being released.
+			// A new COM instance is made on every call, and any earlier one is released first.
+			if (VSS_Database != null)
+				disposeObject();
 			VSS_Database = new SourceSafeTypeLib.VSSDatabaseClass();
 			try
 			{
@@ -2325,7 +2331,8 @@ namespace VssFunctions
 		/// <param name="comment">description of operation</param>
 		/// <param name="fileName">name of file to add in to sourcesafe</param>
 		/// <param name="modDate">date of files last modification</param>
-		public void WriteToFileAndAdd(string strPath, string project, string newProjects, string comment, string fileName, System.DateTime modDate)
+		/// <returns>String description of exception or empty string</returns>
+		public string WriteToFileAndAdd(string strPath, string project, string newProjects, string comment, string fileName, System.DateTime modDate)
 		{
 			// The whole directory chain under strPath is created first. CreateDirectory does
 			// nothing for folders that already exist.
@@ -2356,8 +2363,9 @@ namespace VssFunctions
 
 				// The file must already exist at strPath\fileName. This method only stamps its
 				// dates and does not write any content.
-				AddItemEx(project, newProjects, strPath + "\\" + fileName, comment, flag );
+				return AddItemEx(project, newProjects, strPath + "\\" + fileName, comment, flag );
 			}
+			return "";
 		}
 
 		//for creating folder on sourcesafe
@@ -2370,7 +2378,8 @@ namespace VssFunctions
 		/// <param name="ItemToAdd">File to add into parent / new project</param>
 		/// <param name="AddComment">Comment for add operation</param>
 		/// <param name="Flags">See VSSFlags class</param>
-		public void AddItemEx(string ParentProject, string newProjects, string ItemToAdd,
+		/// <returns>String description of exception or empty string</returns>
+		public string AddItemEx(string ParentProject, string newProjects, string ItemToAdd,
 			string AddComment, int Flags)
 		{
 			
@@ -2399,8 +2408,8 @@ namespace VssFunctions
 				}
 			}
 
-			//Add resource
-			AddItem(ParentProject + newProjects , ItemToAdd , AddComment, 5509120 ); //fileType binary & shared checkout
+			//Add resource to the last project created
+			return AddItem(ParentProject + testProject , ItemToAdd , AddComment, Flags );
 		}
 
 		/// <summary>
@@ -2411,7 +2420,8 @@ namespace VssFunctions
 		/// <param name="inPath">File to check in</param>
 		/// <param name="comment">Comment for check in operation</param>
 		/// <param name="modDate">Date of file last updated</param>
-		public void WriteToFileAndCheckIn(string strPath, string project, string inPath, string comment, DateTime modDate)
+		/// <returns>String description of exception or empty string</returns>
+		public string WriteToFileAndCheckIn(string strPath, string project, string inPath, string comment, DateTime modDate)
 		{
 			// fileName is computed and not used afterwards.
 			string fileName = System.IO.Path.GetFileName(strPath);
@@ -2424,8 +2434,7 @@ namespace VssFunctions
 			new FileInfo(inPath).LastAccessTime = modDate; 
 			new FileInfo(inPath).LastAccessTimeUtc = modDate; 
 			
-			// Returns nothing, so any error text from CheckInItem is lost to the caller.
-			CheckInItem(project , inPath , ref comment , 33919488);
+			return CheckInItem(project , inPath , ref comment , 33919488);
 		}
 
 		/// <summary>

@@ -38,8 +38,8 @@ namespace SSWI2
 			try
 			{
 				SSWIConfig conf = SSWIConfig.Load(AppPath+@"\SSWIConfig.xml");
-				this.Application.Remove("SSWIConfig");
-				this.Application.Add("SSWIConfig",conf);
+				// One set replaces the old configuration, so no request finds none in between.
+				this.Application["SSWIConfig"] = conf;
 			}
 			catch{}
 		}

@@ -34,6 +34,10 @@ namespace SSWI2.Tests
 			Assert.True(wrong.IsError);
 			Assert.Equal("FAILED", wrong.Values[0]);
 			Assert.Equal("Incorrent number of input args", api.Send(new LoginHandler(), "LOGIN", "extra").ErrorMessage);
+			Response refused = api.SendAs(new GetWorkingFolderHandler(), "Admin", "bad", "GETWORKINGFOLDER", "$/", "true");
+			Assert.Equal(new[] { "GETWORKINGFOLDER", "True" }, new[] { refused.Action, refused.IsError.ToString() });
+			api.Config._repositories.Clear();
+			Assert.True(api.Send(new ProjectFileHandler(), "GETPROJECTFILES", "$/").IsError);
 		}
 
 		[Fact]
@@ -81,6 +85,8 @@ namespace SSWI2.Tests
 			Assert.True(evil.IsError);
 			string token = api.Send(new ZipUploadHandler(), "UPLOADZIP", "$/A", Api.Zip("a+b.txt", "a", "sub/b.txt", "b")).Values[0];
 			Assert.Equal(new[] { "true" }, api.Send(new AddFilesHandler(), "ADDFILES", "$/A", token, "upload").Values);
+			token = api.Send(new ZipUploadHandler(), "UPLOADZIP", "$/A", Api.Zip("a+b.txt", "a")).Values[0];
+			Assert.True(api.Send(new AddFilesHandler(), "ADDFILES", "$/A", token, "again").IsError);
 			string[,] history;
 			LANLENORFunctions vss = api.Vss();
 			Assert.Equal("", vss.GetHistory(out history, "$/A/a b.txt", 0));
@@ -92,7 +98,8 @@ namespace SSWI2.Tests
 		public void CreateProjectAndLabel()
 		{
 			Assert.Equal(new[] { "true" }, api.Send(new CreateProjectHandler(), "CREATEPROJECT", "$/", "P", "made").Values);
-			api.Send(new LabelHandler(), "ADDLABEL", "$/P", "REL1", "the first");
+			Assert.False(api.Send(new LabelHandler(), "ADDLABEL", "$/P", "REL1", "the first").IsError);
+			Assert.True(api.Send(new LabelHandler(), "ADDLABEL", "$/Missing", "REL1", "").IsError);
 			string[] label;
 			api.Vss().GetLatestVersionInfo(out label, "$/P", 2);
 			Assert.Equal("REL1", label[0]);
@@ -158,8 +165,11 @@ namespace SSWI2.Tests
 			Assert.Equal("two", File.ReadAllText(got));
 			Assert.Equal(new[] { "OK" }, api.Send(new UndoCheckOutHandler(), "UNDOCHECKOUT", "$/A/f.txt").Values);
 			Assert.Equal("", api.Send(new CheckedOutListHandler(), "GETCHECKEDOUTLIST", "$/", "true").Values[0]);
+			Assert.True(api.Send(new UndoCheckOutHandler(), "UNDOCHECKOUT", "$/A/f.txt").IsError);
 			CheckOutAndIn("three", false);
 			Assert.Equal("", api.Send(new CheckedOutListHandler(), "GETCHECKEDOUTLIST", "$/A", "false").Values[0]);
+			string token = api.Send(new ZipUploadHandler(), "UPLOADZIP", "$/A", Api.Zip("f.txt", "four")).Values[0];
+			Assert.True(api.Send(new checkInHandler(), "CHECKINFILES", "$/A", token, "false", "false", "not out").IsError);
 		}
 
 		[Fact]

@@ -18,6 +18,8 @@ namespace SSWI2.RequestHandlers
 
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("ADDFILES", true, "Unable to login", "");
 
             //Get Values
             string path = ele.SelectNodes("Value")[3].InnerText;
@@ -35,7 +37,7 @@ namespace SSWI2.RequestHandlers
             }
             // Files are added before the temp folder is cleared, so clearing must stay after this
             // call.
-            addRecursive(di, vss, path, comment);
+            string error = addRecursive(di, vss, path, comment);
             try
             {
                 // Failure to clear the temp folder is ignored so that a finished add still reports
@@ -46,25 +48,31 @@ namespace SSWI2.RequestHandlers
             {
             }
             LoginHandler.logout(vss);
-            returnMessage = ResponseWriter.writeResponse("ADDFILES", false, "", "true");
+            if (error.Equals(""))
+                returnMessage = ResponseWriter.writeResponse("ADDFILES", false, "", "true");
+            else
+                returnMessage = ResponseWriter.writeResponse("ADDFILES", true, error, "");
 
             return returnMessage;
         }
 
         /// <summary>
         /// A non-empty result from AddItem is taken as failure; the project is created and the add
-        /// retried once, and the retry's result is not checked.
+        /// retried once. The other files are still added, and the last retry's error is returned.
         /// </summary>
-        private void addRecursive(DirectoryInfo rootDir, LANLENORFunctions vss, string path, string comment)
+        private string addRecursive(DirectoryInfo rootDir, LANLENORFunctions vss, string path, string comment)
         {
             string result;
+            string error = "";
             foreach (FileInfo f in rootDir.GetFiles())
             {
                 result = vss.AddItem(path, f.FullName, comment,0);
                 if (!result.Equals(""))
                 {
                     vss.CreateProject(path, comment);
-                    vss.AddItem(path, f.FullName, comment,0);
+                    result = vss.AddItem(path, f.FullName, comment,0);
+                    if (!result.Equals(""))
+                        error = result;
                 }
             }
             foreach (DirectoryInfo d in rootDir.GetDirectories())
@@ -72,8 +80,11 @@ namespace SSWI2.RequestHandlers
                 // Each subfolder becomes a child project before its contents are added under path
                 // + "/" + name.
                 vss.CreateProject(path, d.Name, comment);
-                addRecursive(d, vss, path + "/" + d.Name, comment);
+                result = addRecursive(d, vss, path + "/" + d.Name, comment);
+                if (!result.Equals(""))
+                    error = result;
             }
+            return error;
         }
 
         private static bool isUnderFolder(string dir, string baseDir)

@@ -19,6 +19,8 @@ namespace SSWI2.RequestHandlers
             ReturnData files = new ReturnData();
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("GETCHECKEDOUTLIST", true, "Unable to login", "");
 
             // Get params from ele XMLElement
             string path = ele.SelectNodes("Value")[3].InnerText;
@@ -100,7 +102,7 @@ namespace SSWI2.RequestHandlers
                 {
                     if (recursive)
                     {
-                        getFilesRecursive(vss, children[i, 11] + "/" + children[i, 0], ele, conf, recursive, ref folders);
+                        getFilesRecursive(vss, (children[i, 11].EndsWith("/") ? children[i, 11] : children[i, 11] + "/") + children[i, 0], ele, conf, recursive, ref folders);
                     }
                 }
             }

@@ -15,6 +15,8 @@ namespace SSWI2.RequestHandlers
             string msg = "";
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("CREATEPROJECT", true, "Unable to login", "");
 
             string vssPath=ele.SelectNodes("Value")[3].InnerText;
             string name = ele.SelectNodes("Value")[4].InnerText;

@@ -15,6 +15,8 @@ namespace SSWI2.RequestHandlers
             string msg = "";
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("DELETE", true, "Unable to login", "");
             
             //Get Values
             string path = ele.SelectNodes("Value")[3].InnerText;

@@ -18,6 +18,8 @@ namespace SSWI2.RequestHandlers
             FileHistory data = new FileHistory();
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("FILEHISTORY", true, "Unable to login", "");
 
             string path = ele.SelectNodes("Value")[3].InnerText;
 

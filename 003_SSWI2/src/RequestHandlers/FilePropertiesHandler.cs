@@ -19,6 +19,8 @@ namespace SSWI2.RequestHandlers
             string errorMessage = "";
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("FILEPROPERTIESDATA", true, "Unable to login", "");
 
             string path = ele.SelectNodes("Value")[3].InnerText;
             // With no '/', LastIndexOf gives -1, so the whole path is used as the name.

@@ -24,6 +24,8 @@ namespace SSWI2.RequestHandlers
 
             //login to server
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("GETLATESTVERSION", true, "Unable to login", "");
 
             //setup inargs
             string vsspath = ele.SelectNodes("Value").Item(3).InnerText;

@@ -14,6 +14,8 @@ namespace SSWI2.RequestHandlers
         {
             string responseString = "";
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("GETWORKINGFOLDER", true, "Unable to login", "");
             string vsspath =  ele.SelectNodes("Value").Item(3).InnerText;
             bool isWindows =  System.Boolean.Parse(ele.SelectNodes("Value").Item(4).InnerText);
 		

@@ -15,25 +15,36 @@ namespace SSWI2.RequestHandlers
         {
             string responseString = "";
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("ADDLABEL", true, "Unable to login", "");
 
             //read Vss Source Path
             string vsspath = ele.SelectNodes("Value").Item(3).InnerText;
             string shortComment = ele.SelectNodes("Value").Item(4).InnerText;
             string longComment = ele.SelectNodes("Value").Item(5).InnerText;
 
+            string result = "";
             if (vsspath.IndexOf(";") != -1)
             {
                 for (int i = 0; i < vsspath.Split(';').Length; i++)
                 {
-                    vss.LabelItem(vsspath.Split(';')[i], shortComment, longComment);
+                    result = vss.LabelItem(vsspath.Split(';')[i], shortComment, longComment);
+                    if (!result.Equals(""))
+                    {
+                        break;
+                    }
                 }
             }
             else
             {
-                vss.LabelItem(vsspath, shortComment, longComment);
+                result = vss.LabelItem(vsspath, shortComment, longComment);
             }
 
             LoginHandler.logout(vss);
+            if (!result.Equals(""))
+            {
+                return ResponseWriter.writeResponse("ADDLABEL", true, result, "");
+            }
             return ResponseWriter.writeResponse("ADDLABEL", false, "", "true");
         }
     }

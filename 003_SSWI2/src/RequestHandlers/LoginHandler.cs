@@ -55,6 +55,10 @@ namespace SSWI2.RequestHandlers
             SSWIRepository repository = null;
 
             repository = getRepository(conf, ele);
+            if(repository == null)
+            {
+                return null;
+            }
 
             string username = getUsername(conf,ele);
             string password = getPassword(conf,ele);

@@ -15,6 +15,8 @@ namespace SSWI2.RequestHandlers
         {
             string responseString = "";
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("PINFILE", true, "Unable to login", "");
             string vsspath = ele.SelectNodes("Value").Item(3).InnerText;
             string version = ele.SelectNodes("Value").Item(4).InnerText;
 		

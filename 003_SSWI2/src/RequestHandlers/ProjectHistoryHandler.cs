@@ -18,6 +18,8 @@ namespace SSWI2.RequestHandlers
             string responseString = "";
             ArrayList retArgs = new ArrayList();
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("PROJECTHISTORY", true, "Unable to login", "");
             string vsspath = ele.SelectNodes("Value").Item(3).InnerText;
 
             string tempDir = System.Guid.NewGuid().ToString();

@@ -17,6 +17,8 @@ namespace SSWI2.RequestHandlers
             string responseString = "";
             ArrayList retArgs = new ArrayList();
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("GETPROJECTTREE", true, "Unable to login", "");
             string vsspath = ele.SelectNodes("Value").Item(3).InnerText;
             string[] itemData = null;
 

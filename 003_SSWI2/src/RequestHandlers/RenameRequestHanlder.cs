@@ -14,6 +14,8 @@ namespace SSWI2.RequestHandlers
         {
             string retVal = "";
             LANLENORFunctions vssFuncts = LoginHandler.login(conf, ele);
+            if (vssFuncts == null)
+                return ResponseWriter.writeResponse("RENAME", true, "Unable to login", "");
 
             // Values at positions 3 and 4 of the request hold the item and new name; fewer than
             // five Value nodes throws before logout.

@@ -17,6 +17,8 @@ namespace SSWI2.RequestHandlers
 		{
 			string resp = "";
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			if (vssAccess == null)
+				return ResponseWriter.writeResponse("SETFILETYPE", true, "Unable to login", "");
 			string itemPath = ele.SelectNodes("Value")[3].InnerText;
 			bool setBinary = Boolean.Parse(ele.SelectNodes("Value")[4].InnerText);
 
@@ -25,9 +27,9 @@ namespace SSWI2.RequestHandlers
 			LoginHandler.logout(vssAccess);
 
 			if(result.Equals(""))
-				resp = ResponseWriter.writeResponse( "RECOVERITEM", false, "", new string[] { "true" } );
+				resp = ResponseWriter.writeResponse( "SETFILETYPE", false, "", new string[] { "true" } );
 			else
-				resp = ResponseWriter.writeResponse( "RECOVERITEM", true, result, new string[] { "" } );
+				resp = ResponseWriter.writeResponse( "SETFILETYPE", true, result, new string[] { "" } );
 
 			return resp;
 		}

@@ -21,6 +21,8 @@ namespace SSWI2.RequestHandlers
 			ArrayList items = new ArrayList();
 
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			if (vssAccess == null)
+				return ResponseWriter.writeResponse("SETWORKINGFOLDER", true, "Unable to login", "");
 
 			string itemPath = ele.SelectNodes("Value")[3].InnerText;
 			string folderPath = ele.SelectNodes("Value")[4].InnerText;
@@ -30,9 +32,9 @@ namespace SSWI2.RequestHandlers
 			string result = vssAccess.SetWorkingFolder( itemPath, folderPath );
 
 			if( result=="" )
-				resp = ResponseWriter.writeResponse("GETLATESTVERSION",false,"",new string[]{"OK"});
+				resp = ResponseWriter.writeResponse("SETWORKINGFOLDER",false,"",new string[]{"OK"});
 			else
-				resp = ResponseWriter.writeResponse("GETLATESTVERSION",true,result,new string[]{""});
+				resp = ResponseWriter.writeResponse("SETWORKINGFOLDER",true,result,new string[]{""});
 
 			LoginHandler.logout(vssAccess);
 			return resp;

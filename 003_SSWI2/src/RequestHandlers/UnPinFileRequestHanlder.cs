@@ -18,6 +18,8 @@ namespace SSWI2.RequestHandlers
 			string resp = "";
 
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			if (vssAccess == null)
+				return ResponseWriter.writeResponse("UNPINITEM", true, "Unable to login", "");
 			string itemPath = ele.SelectNodes("Value")[3].InnerText;
 			string result = "";
 			// unpin answers the latest version number when it succeeds and throws when it fails.

@@ -18,14 +18,21 @@ namespace SSWI2.RequestHandlers
 			string resp = "";
 
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			if (vssAccess == null)
+				return ResponseWriter.writeResponse("UNDOCHECKOUT", true, "Unable to login", "");
 			string itemPath = ele.SelectNodes("Value")[3].InnerText;
 			string result = "";
 			for(int i=0;i<itemPath.Split('|').Length;i++)
 			{
 				result = vssAccess.UnCheckOutItem(itemPath.Split('|')[i].ToString(), "" , 0);
+				if(!result.Equals(""))
+					break;
 			}
 
-			resp = ResponseWriter.writeResponse("UNDOCHECKOUT",false,"",new string[]{"OK"});
+			if(result.Equals(""))
+				resp = ResponseWriter.writeResponse("UNDOCHECKOUT",false,"",new string[]{"OK"});
+			else
+				resp = ResponseWriter.writeResponse("UNDOCHECKOUT",true,result,new string[]{""});
 			LoginHandler.logout(vssAccess);
 			return resp;
 		}

@@ -22,6 +22,8 @@ namespace SSWI2.RequestHandlers
 			ArrayList items = new ArrayList();
 
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			if (vssAccess == null)
+				return ResponseWriter.writeResponse("GETUSERPERMISSIONS", true, "Unable to login", "");
 
 			string itemPath = ele.SelectNodes( "Value" )[3].InnerText;
 			int rights = 0;

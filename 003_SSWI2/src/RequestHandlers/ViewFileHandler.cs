@@ -17,6 +17,8 @@ namespace SSWI2.RequestHandlers
 		{
 			string resp = "";
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			if (vssAccess == null)
+				return ResponseWriter.writeResponse("VIEWITEM", true, "Unable to login", "");
 
 			string itemPath = ele.SelectNodes("Value")[3].InnerText;
 			bool isBinary = false;

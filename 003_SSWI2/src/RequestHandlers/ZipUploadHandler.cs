@@ -22,6 +22,8 @@ namespace SSWI2.RequestHandlers
 		{
 			string resp = "";
 			VssFunctions.LANLENORFunctions vAccess = LoginHandler.login( conf, ele );
+			if (vAccess == null)
+				return ResponseWriter.writeResponse("UPLOADZIP", true, "Unable to login", "");
 			string dirPath = ele.SelectNodes("Value")[3].InnerText;
 			string zipData = ele.SelectNodes("Value")[4].InnerText;
 			Zip zp = new Zip();

@@ -17,6 +17,8 @@ namespace SSWI2.RequestHandlers
             string msg = "";
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("ADDFILES", true, "Unable to login", "");
 
             //Get Values
             string path = ele.SelectNodes("Value")[3].InnerText;
@@ -36,7 +38,7 @@ namespace SSWI2.RequestHandlers
                 // This handler reports under the ADDFILES response name.
                 return ResponseWriter.writeResponse("ADDFILES", true, "Invalid folder", "");
             }
-            addRecursive(di, vss, path, ref comment, (int)ivssflags);
+            string error = addRecursive(di, vss, path, ref comment, (int)ivssflags);
             try
             {
                 vss.clearFolder(di.FullName, false);
@@ -45,7 +47,10 @@ namespace SSWI2.RequestHandlers
             {
             }
             LoginHandler.logout(vss);
-            msg = ResponseWriter.writeResponse("ADDFILES", false, "", "true");
+            if (error.Equals(""))
+                msg = ResponseWriter.writeResponse("ADDFILES", false, "", "true");
+            else
+                msg = ResponseWriter.writeResponse("ADDFILES", true, error, "");
             return msg;
         }
 
@@ -59,19 +64,25 @@ namespace SSWI2.RequestHandlers
 
         /// <summary>
         /// Comment is passed by reference, so a change CheckInItem makes to it carries to the
-        /// following files.
+        /// following files. The other files are still checked in, and the last error is returned.
         /// </summary>
-        private void addRecursive(DirectoryInfo rootDir, LANLENORFunctions vss, string path, ref string comment,  int flags)
+        private string addRecursive(DirectoryInfo rootDir, LANLENORFunctions vss, string path, ref string comment,  int flags)
         {
-
+            string result;
+            string error = "";
             foreach (FileInfo f in rootDir.GetFiles())
             {
-                vss.CheckInItem(path + "/" + f.Name, f.FullName, ref comment, flags);
+                result = vss.CheckInItem(path + "/" + f.Name, f.FullName, ref comment, flags);
+                if (!result.Equals(""))
+                    error = result;
             }
             foreach (DirectoryInfo d in rootDir.GetDirectories())
             {
-                addRecursive(d, vss, path + "/" + d.Name, ref comment, flags);
+                result = addRecursive(d, vss, path + "/" + d.Name, ref comment, flags);
+                if (!result.Equals(""))
+                    error = result;
             }
+            return error;
         }
     }
 }

@@ -32,6 +32,8 @@ namespace SSWI2.RequestHandlers
             
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
+            if (vss == null)
+                return ResponseWriter.writeResponse("CHECKOUT", true, "Unable to login", "");
 
             // Get params from ele XMLElement
             string path = ele.SelectNodes("Value")[3].InnerText;

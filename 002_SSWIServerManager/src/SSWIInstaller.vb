@@ -114,15 +114,17 @@ Public Class SSWIInstaller
 
 
         Catch ex As Exception
-            ' Any failure in the steps above shows the full exception and rolls back.
+            ' Any failure in the steps above shows the full exception, rolls back and fails the
+            ' install.
             MsgBox(ex.ToString())
             Me.Rollback(stateSaver)
+            Throw
         End Try
     End Sub
 
     ''' <summary>
-    ''' For site 1 this runs "aspnet_regiis -sn W3SVC/1/root/SSWI". Start returns without waiting,
-    ''' so the tool's result does not reach Install.
+    ''' For site 1 this runs "aspnet_regiis -sn W3SVC/1/root/SSWI" and waits for it, reading its
+    ''' output; the tool's result does not reach Install.
     ''' </summary>
     Private Sub setDotNetVersion(ByVal webSiteNum As Integer, ByVal VDirName As String)
         Dim cmd As String
@@ -140,6 +142,9 @@ Public Class SSWIInstaller
         cmdProc.StartInfo.CreateNoWindow = True
         cmdProc.StartInfo.RedirectStandardOutput = True
         cmdProc.Start()
+        cmdProc.StandardOutput.ReadToEnd()
+        cmdProc.WaitForExit()
+        cmdProc.Dispose()
     End Sub
 
     Private Sub createTrialLicense()

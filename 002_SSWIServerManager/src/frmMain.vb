@@ -315,7 +315,7 @@ Public Class frmMain
                 End If
             Next
 
-            lstUsers.Items.Remove(lstVSSDBs.SelectedItem)
+            lstVSSDBs.Items.Remove(lstVSSDBs.SelectedItem)
             formatDialog()
         End If
     End Sub
@@ -390,9 +390,12 @@ Public Class frmMain
             MsgBox("Unable to detect SSWI server configuration file, Please contact Technical Support", MsgBoxStyle.ApplicationModal Or MsgBoxStyle.Critical, "ERROR...")
             Exit Sub
         End Try
-        ' Expects an identity element under system.web; SelectSingleNode returns Nothing when it
-        ' is absent.
+        ' Without an identity element under system.web no identity is set, as with empty values.
         Dim node As Xml.XmlNode = web.SelectSingleNode("/configuration/system.web/identity")
+        If node Is Nothing Then
+            lblAuthDesc.ForeColor = Color.Red
+            Exit Sub
+        End If
         If node.Attributes("userName") Is Nothing Then
             lblAuthDesc.ForeColor = Color.Red
         Else
@@ -426,7 +429,11 @@ Public Class frmMain
             Exit Sub
         End Try
         Dim node As Xml.XmlNode = web.SelectSingleNode("/configuration/system.web/identity")
-        ' Missing attributes are created first, so the assignments below always have a target.
+        ' A missing identity element and missing attributes are created first, so the assignments
+        ' below always have a target.
+        If node Is Nothing Then
+            node = web.SelectSingleNode("/configuration/system.web").AppendChild(web.CreateElement("identity"))
+        End If
         If node.Attributes("userName") Is Nothing Then
             node.Attributes.Append(web.CreateAttribute("userName"))
         End If

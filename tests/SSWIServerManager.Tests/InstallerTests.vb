@@ -73,4 +73,13 @@ Public Class InstallerTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AFailedStepIsShownRolledBackAndFailsTheInstall()
+        Using install As New Installation(New String() {"web", "Default Web Site"})
+            OnUiThread(Sub() Assert.Throws(Of InvalidCastException)(Sub() install.Install(Press("OK"))))
+            Assert.False(File.Exists(Path.Combine(install.Folder, "SSWIConfig.xml")))
+            Assert.Empty(install.Managers())
+        End Using
+    End Sub
+
 End Class

@@ -125,6 +125,14 @@ Public Class ServerManagerTests
                 main.txtAuthPassword.Text = "secret"
                 Dialogs.Raise(main, "lblUpdateAuth_Click")
                 Assert.Equal(New String() {"web", "secret"}, New String() {install.Identity("userName"), install.Identity("password")})
+                main.Dispose()
+
+                File.WriteAllText(install.WebConfig, "<?xml version=""1.0""?><configuration><system.web /></configuration>")
+                main = install.OpenMain()
+                Assert.Equal("", main.txtAuthUserName.Text)
+                main.txtAuthUserName.Text = "web"
+                Dialogs.Raise(main, "lblUpdateAuth_Click")
+                Assert.Equal("web", install.Identity("userName"))
             End Sub)
     End Sub
 

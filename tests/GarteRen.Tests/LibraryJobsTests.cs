@@ -10,7 +10,6 @@ namespace GarteRen.Tests
 	{
 		readonly TestDatabase db = new TestDatabase();
 		LANLENORFunctions vss { get { return db.Vss; } }
-		const int Recursive = 8192;
 
 		public void Dispose() { db.Dispose(); }
 
@@ -103,7 +102,7 @@ namespace GarteRen.Tests
 		{
 			Assert.Equal("", vss.CreateProject("$/A/B/C", "levels"));
 			Assert.Equal("", vss.AddItem("$/A/B/C", db.Local("a.txt", "a"), "", 0));
-			Assert.Equal("", vss.AddItemEx("$/A", "\\X\\Y", db.Local("b.txt", "b"), "", 2097152));
+			Assert.Equal("", vss.AddItemEx("$/A", "\\X\\Y", db.Local("b.txt", "b"), "", (int)new GarteRen().FlagFileTypeBinary()));
 			db.Local("drop\\sub\\c.txt", "c");
 			Assert.Equal("", vss.WriteToFileAndAdd(db.Under("work\\drop"), "$/A", "\\X", "", "sub\\c.txt", new DateTime(2020, 1, 2)));
 			Assert.NotEqual("", vss.AddItemEx("$/A", "\\X\\Y", db.Local("b.txt", "b"), "", 0));
@@ -185,7 +184,8 @@ namespace GarteRen.Tests
 			Assert.NotEqual("", vss.CheckInItem("$/A/f.txt", local, ref comment, 0));
 			vss.CheckOutItem("$/A/f.txt", local, ref comment, 0);
 			File.WriteAllText(local, "four");
-			Assert.Equal("", vss.CheckInItem("$/A/f.txt", local, ref comment, 131072));
+			Assert.Equal("", vss.CheckInItem("$/A/f.txt", local, ref comment, (int)new GarteRen().FlagKeepCheckedOutYes()));
+
 			int state = 0;
 			vss.GetCheckOutState("$/A/f.txt", ref state);
 			Assert.Equal(2, state);

@@ -10,7 +10,8 @@ namespace GarteRen.Tests
 	{
 		readonly TestDatabase db = new TestDatabase();
 		LANLENORFunctions vss { get { return db.Vss; } }
-		const int Recursive = 8192;
+		static readonly int Recursive = (int)new GarteRen().FlagRecursiveYes();
+
 
 		public void Dispose() { db.Dispose(); }
 

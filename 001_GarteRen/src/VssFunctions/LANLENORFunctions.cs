@@ -3,7 +3,6 @@ using System.IO;
 using System.Runtime.InteropServices;
 using System.Security.Principal;
 using System.Text;
-using System.Threading;
 using GarteRen;
 
 using SourceSafeTypeLib;
@@ -349,7 +348,7 @@ namespace VssFunctions
 			{
 				// The path is split on '/'. For example, "$/A/B" gives ["$", "A", "B"]. This
 				// creates A under "$", then B under "$/A".
-				string[] folders = (path.Split('/'));
+				string[] folders = path.Split('/');
 				string tempProjPath = folders[0];
 				string result = "";
 				for (int i =1; i < folders.Length; i ++)
@@ -567,32 +566,32 @@ namespace VssFunctions
 
 			try 
 			{
-				int tmpi = 0;
+				int row = 0;
 				//Find these users/dates
 				foreach (SourceSafeTypeLib.VSSCheckout VSS_Checkout in VSS_Item.Checkouts)
 				{	
 					//0 = Username
-					CheckOutData[tmpi,0] = VSS_Checkout.Username;
+					CheckOutData[row,0] = VSS_Checkout.Username;
 					//1 = User's check out date
-					CheckOutData[tmpi,1] = VSS_Checkout.Date.ToString();
+					CheckOutData[row,1] = VSS_Checkout.Date.ToString();
 					//2 = User's check out version
-					CheckOutData[tmpi,2] = VSS_Checkout.VersionNumber.ToString();
+					CheckOutData[row,2] = VSS_Checkout.VersionNumber.ToString();
 					//3 = User's machine name
-					CheckOutData[tmpi,3] = VSS_Checkout.Machine;
+					CheckOutData[row,3] = VSS_Checkout.Machine;
 					//4 = User's local file path (checked out to)
-					CheckOutData[tmpi,4] = VSS_Checkout.LocalSpec;
+					CheckOutData[row,4] = VSS_Checkout.LocalSpec;
 					//5 = Parent directory
 					if(VSS_Item.Parent.Name == "") 
-						CheckOutData[tmpi,5] = proj_Root; 
+						CheckOutData[row,5] = proj_Root; 
 					else 
-						CheckOutData[tmpi,5] = VSS_Item.Parent.Name;
+						CheckOutData[row,5] = VSS_Item.Parent.Name;
 					//6 = User's check out comment
-					CheckOutData[tmpi,6] = VSS_Checkout.Comment;
+					CheckOutData[row,6] = VSS_Checkout.Comment;
 					//7 = File name without path
-					CheckOutData[tmpi,7] = VSS_Item.Name;
+					CheckOutData[row,7] = VSS_Item.Name;
 					// Every row repeats the same parent (column 5) and file name (column 7). Only
 					// the checkout fields vary from row to row.
-					tmpi += 1;
+					row += 1;
 				}
 			}
 			//If an exception occurred return it to the caller
@@ -650,9 +649,6 @@ namespace VssFunctions
 
 				// Allocate a string array to hold the item properties
 				data = new string[12];
-			
-				// fileName is built but not used afterwards.
-				string fileName = tempFolder + "\\" + VSS_Item.Name;
 
 				i = 0;
 				// 0 = Item name without path
@@ -666,7 +662,7 @@ namespace VssFunctions
 				i++;
 
 				// Get the item check out state only if file
-				if (VSS_Item.Type == 1) // file
+				if (VSS_Item.Type == (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE)
 				{
 					// 3 = 0 - not checked out, 1 - checked out by another user, 2 - Checked out to the current user
 					// see ide for possible definitions.
@@ -764,10 +760,7 @@ namespace VssFunctions
 			//Late bind string to temp
 			for(int j = 0; j < 12; j ++)
 				temp[currBound+1,j] = Child[0,j];
-			//Release array clone object
-			object oCheckedOutFiles = new object();
-			//Clone temp into checkedOutFiles
-			checkedOutFiles = (string[,])temp.Clone();
+			checkedOutFiles = temp;
 		}
 
 		/// <summary>
@@ -778,8 +771,6 @@ namespace VssFunctions
 		{
 			string returnPath = string.Empty;
 
-			// length is computed and not read.
-			int length = PartA.Length;
 			if(PartA.Substring(PartA.Length-1,1) != "/")
 			{
 				returnPath = PartA +"/"+ PartB;
@@ -873,10 +864,10 @@ namespace VssFunctions
 		/// <returns>The user's read only flag</returns>
 		private Boolean internalVerifyUserHasAccess(string user)
 		{
-			Boolean userCanAccess = false;
-            IsUserReadOnly(user,ref userCanAccess);
+			Boolean readOnly = false;
+            IsUserReadOnly(user,ref readOnly);
 
-			return userCanAccess;
+			return readOnly;
 		}
 
 		/// <summary>
@@ -892,7 +883,7 @@ namespace VssFunctions
 		{ 
 			// Children starts as a 0-row array, so a failed lookup still hands back a usable empty
 			// result.
-			int recordsize = 0;  //int columns = 0;
+			int recordsize = 0;
 			Children = new string[recordsize,12];
 
 			//Get the username
@@ -918,7 +909,7 @@ namespace VssFunctions
 
 					//Get them all
 					Children = new string[recordsize,12];
-					// From here on, recursize is reused as the column index within the current
+					// From here on, recordsize is reused as the column index within the current
 					// row. It is reset to 0 at the end of each row.
 					recordsize = 0;
 
@@ -936,7 +927,7 @@ namespace VssFunctions
 
 						// Type 1 is a file. Only files get checkout data (columns 3–9) and the
 						// pinned check (column 10).
-						if (VSS_Item.Type == 1) // file
+						if (VSS_Item.Type == (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE)
 						{
 							Children[cnt,recordsize] = VSS_Item.IsCheckedOut.ToString();
 							recordsize++;
@@ -1068,7 +1059,7 @@ namespace VssFunctions
 			string FullPath = "";
 
 			//If it's a project - return the project's spec
-			if(VSS_Item.Type != 1) 
+			if(VSS_Item.Type != (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE) 
 				return VSS_Item.Spec ;
 
 			// Loop to the root project.
@@ -1235,11 +1226,10 @@ namespace VssFunctions
 		{
 			int recordsize = 0;
 			SourceSafeTypeLib.VSSItem VSS_Item = VSS_Database.get_VSSItem(ItemPath, false);
-			// This counting pass only sizes the array. The cast makes a non-version entry throw
-			// here, outside the try.
-			foreach (object version in VSS_Item.get_Versions(Flags))
+			// This counting pass only sizes the array. The foreach's cast makes a non-version
+			// entry throw here, outside the try.
+			foreach (SourceSafeTypeLib.VSSVersion version in VSS_Item.get_Versions(Flags))
 			{
-				SourceSafeTypeLib.VSSVersion vsfItem = (SourceSafeTypeLib.VSSVersion)version;
 				recordsize ++;
 			}
 			// Columns: 0 version, 1 user, 2 date, 3 action, 4 label, 5 label comment, 6 item name,
@@ -1340,7 +1330,7 @@ namespace VssFunctions
 			// Get all the latest version from the sourcesafe
 			int versionToGet = 0;
 			string localFilePath = string.Empty;
-			if (vssItem.Type == 1) // it is a file
+			if (vssItem.Type == (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE)
 			{
 				localFilePath = localFolder + vssItem.Name;
 				vssItem.Get (ref localFilePath , versionToGet);
@@ -1351,7 +1341,7 @@ namespace VssFunctions
 				{
 					// Type 0 is a project and is recursed into. Any other type is fetched as a
 					// file into the current folder.
-					if (item.Type == 0) // it is a project 
+					if (item.Type == (int)SourceSafeTypeLib.VSSItemType.VSSITEM_PROJECT)
 					{ 
 						//recursive call with project item and new local folder to GetItemsRecursively. 
 						GetItemsRecursively(item, localFolder + item.Name); 
@@ -1626,14 +1616,14 @@ namespace VssFunctions
 
 				if(recursive)
 				{
-					foreach (SourceSafeTypeLib.VSSItem subItems in VSS_Item.get_Items(false))   
+					foreach (SourceSafeTypeLib.VSSItem subItem in VSS_Item.get_Items(false))   
 					{
 						// Only non-file items recurse. Files in the project are covered by the
 						// project-level Get above.
-						if (subItems.Type != (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE) 
+						if (subItem.Type != (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE) 
 						{
 							//recursive call with project item and new local folder to GetVersionByLabel. 
-							string result = GetVersionByLabel(subItems.Spec, Label, LocalPath + "\\" + subItems.Spec.Substring(subItems.Spec.LastIndexOf("/"))  , Flags, recursive);
+							string result = GetVersionByLabel(subItem.Spec, Label, LocalPath + "\\" + subItem.Spec.Substring(subItem.Spec.LastIndexOf("/"))  , Flags, recursive);
 							if (result != "")
 								return result;
 						}
@@ -1670,12 +1660,12 @@ namespace VssFunctions
 
 				if(recursive)
 				{
-					foreach (SourceSafeTypeLib.VSSItem subItems in VSS_Item.get_Items(false))   
+					foreach (SourceSafeTypeLib.VSSItem subItem in VSS_Item.get_Items(false))   
 					{
-						if (subItems.Type != (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE) 
+						if (subItem.Type != (int)SourceSafeTypeLib.VSSItemType.VSSITEM_FILE) 
 						{
 							//recursive call with project item and new local folder to GetVersionByVersionNumber. 
-							GetVersionByVersionNumber(subItems.Spec, VersionNumber, LocalPath + "\\" + subItems.Spec.Substring(subItems.Spec.LastIndexOf("/")), Flags ,recursive); 
+							GetVersionByVersionNumber(subItem.Spec, VersionNumber, LocalPath + "\\" + subItem.Spec.Substring(subItem.Spec.LastIndexOf("/")), Flags ,recursive); 
 						}
 					}
 				}
@@ -1867,13 +1857,12 @@ namespace VssFunctions
 		public string IsItemDeleted(string FilePath, ref bool Deleted)
 		{
 			// Deleted is set to false up front, so it stays false when the item is not found.
-			bool Del = true;
 			Deleted = false;
 			try
 			{				
 				// Passing true allows the lookup to reach deleted items as well as live ones.
 				SourceSafeTypeLib.VSSItem VSS_Item = VSS_Database.get_VSSItem(FilePath, true);
-				if (VSS_Item.Deleted == Del) 
+				if (VSS_Item.Deleted) 
 				{
 					Deleted = true;
 				}
@@ -2311,13 +2300,13 @@ namespace VssFunctions
 				StreamWriter writer = new StreamWriter(fileName);
 				writer.Write(contents);
 				writer.Close();
-				return ("");
+				return "";
 			}
 			catch(Exception)
 			{
 				// On failure the caller gets the Windows account name instead of the exception, so
 				// a non-empty result here means failure but carries no detail.
-				return (WindowsIdentity.GetCurrent().Name);
+				return WindowsIdentity.GetCurrent().Name;
 			}
 		}
 	
@@ -2336,17 +2325,15 @@ namespace VssFunctions
 		{
 			// The whole directory chain under strPath is created first. CreateDirectory does
 			// nothing for folders that already exist.
-			string dropLocation = strPath;
-
-			System.IO.Directory.CreateDirectory(dropLocation);
+			System.IO.Directory.CreateDirectory(strPath);
 
 			//Ignore SCC files
 			if(fileName != System.String.Empty && (new FileInfo(fileName).Extension.ToUpper() != ".SCC"))
 			{
 
 				//Create missing resource directories
-				if(!new FileInfo(dropLocation + "\\" + fileName).Directory.Exists)
-				{	new FileInfo(dropLocation + "\\" + fileName).Directory.Create();	}
+				if(!new FileInfo(strPath + "\\" + fileName).Directory.Exists)
+				{	new FileInfo(strPath + "\\" + fileName).Directory.Create();	}
 
 
 				//Flag the file type for auto detection
@@ -2385,7 +2372,7 @@ namespace VssFunctions
 			
 			// Builds the project path one level at a time, with a '/' before each name, as
 			// projects are created.
-			string		testProject		= "";
+			string		newProjectPath		= "";
 
 			//Split the individual projects to create
 			if(newProjects != null && newProjects.IndexOf("\\") != -1)
@@ -2401,15 +2388,15 @@ namespace VssFunctions
 					{
 						// The created project's error text is discarded, so levels that already
 						// exist do not stop the loop.
-						CreateProject(ParentProject + testProject, folders[i], AddComment);
+						CreateProject(ParentProject + newProjectPath, folders[i], AddComment);
 					}
 					catch{}	//skip any exceptions as major errors would've shown on login check
-					testProject = testProject + "/" + folders[i];
+					newProjectPath = newProjectPath + "/" + folders[i];
 				}
 			}
 
 			//Add resource to the last project created
-			return AddItem(ParentProject + testProject , ItemToAdd , AddComment, Flags );
+			return AddItem(ParentProject + newProjectPath , ItemToAdd , AddComment, Flags );
 		}
 
 		/// <summary>
@@ -2423,9 +2410,6 @@ namespace VssFunctions
 		/// <returns>String description of exception or empty string</returns>
 		public string WriteToFileAndCheckIn(string strPath, string project, string inPath, string comment, DateTime modDate)
 		{
-			// fileName is computed and not used afterwards.
-			string fileName = System.IO.Path.GetFileName(strPath);
-
 			//Apply the file system dates before updating SourceSafe file
 			new FileInfo(inPath).LastWriteTime = modDate; 
 			// The UTC setter follows the local one and overwrites it, so modDate ends up applied
@@ -2590,15 +2574,15 @@ namespace VssFunctions
 			SourceSafeTypeLib.VSSItem VSS_Item = VSS_Database.get_VSSItem(ItemPath , false);
 
 			SourceSafeTypeLib.VSSItem VSS_Parent = VSS_Item.Parent;
-			SourceSafeTypeLib.VSSItem VSS_version = null;			
+			SourceSafeTypeLib.VSSItem VSS_VersionItem = null;			
 
 			//Get the version to pin
 			foreach (SourceSafeTypeLib.VSSVersion VSS_Version in VSS_Item.get_Versions(0)) // all versions
-			{	if(VSS_Version.VersionNumber == version) VSS_version = VSS_Version.VSSItem;			}
+			{	if(VSS_Version.VersionNumber == version) VSS_VersionItem = VSS_Version.VSSItem;			}
 
 			//Pin
-			if(VSS_version != null)
-				VSS_Parent.Share(VSS_version,"",0);
+			if(VSS_VersionItem != null)
+				VSS_Parent.Share(VSS_VersionItem,"",0);
 
 			VSS_Parent = null;
 			VSS_Item = null;

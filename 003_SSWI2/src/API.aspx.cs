@@ -78,14 +78,14 @@ namespace SSWI2
 
 			if(Request.Params["SSWIRequest"] != null && Request.Params["SSWIRequest"].Length!=0)
 			{
-				XmlDocument xtd = new XmlDocument();
-				xtd.XmlResolver = null;
+				XmlDocument requestXml = new XmlDocument();
+				requestXml.XmlResolver = null;
 				try
 				{
 					
-					xtd.LoadXml(Server.UrlDecode(Request.Params["SSWIRequest"]));
-					prepDoc(ref xtd);
-					foreach(XmlElement ele in xtd.SelectNodes("/SSWIRequest"))
+					requestXml.LoadXml(Server.UrlDecode(Request.Params["SSWIRequest"]));
+					prepDoc(ref requestXml);
+					foreach(XmlElement ele in requestXml.SelectNodes("/SSWIRequest"))
 					{
 						try
 						{

@@ -2,7 +2,7 @@ using System;
 using SSWI2.Config;
 using System.Xml;
 using VssFunctions;
-using ReturnData = System.Collections.ArrayList;
+using System.Collections;
 using System.Web;
 
 namespace SSWI2.RequestHandlers
@@ -16,7 +16,7 @@ namespace SSWI2.RequestHandlers
         public string Handle(XmlElement ele, SSWIConfig conf)
         {
             string msg = "";
-            ReturnData files = new ReturnData();
+            ArrayList files = new ArrayList();
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
             if (vss == null)
@@ -51,7 +51,7 @@ namespace SSWI2.RequestHandlers
         /// In each children row, column 1 equal to "1" marks a file; any other value is treated as
         /// a project and descended into when recursive is set.
         /// </summary>
-        private void getFilesRecursive(LANLENORFunctions vss, string currentNode, XmlElement ele, SSWIConfig conf, Boolean recursive, ref ReturnData folders)
+        private void getFilesRecursive(LANLENORFunctions vss, string currentNode, XmlElement ele, SSWIConfig conf, Boolean recursive, ref ArrayList files)
         {
             string[,] children = null;
             string token = Guid.NewGuid().ToString();
@@ -95,14 +95,14 @@ namespace SSWI2.RequestHandlers
                         // The fields are encoded one by one and then the whole record again, so
                         // the delimiter and tags cannot clash with values; FOLDER is encoded only
                         // by the outer pass.
-                        folders.Add(HttpUtility.UrlEncode("<NAME>"+name+"</NAME><PATH>"+path+"</PATH><USER>"+user+"</USER><FOLDER>"+folder+"</FOLDER><VERSION>"+v+"</VERSION><SHARED>"+shared+"</SHARED><WF></WF><PINNED></PINNED>"));
+                        files.Add(HttpUtility.UrlEncode("<NAME>"+name+"</NAME><PATH>"+path+"</PATH><USER>"+user+"</USER><FOLDER>"+folder+"</FOLDER><VERSION>"+v+"</VERSION><SHARED>"+shared+"</SHARED><WF></WF><PINNED></PINNED>"));
                     }
                 }
                 else
                 {
                     if (recursive)
                     {
-                        getFilesRecursive(vss, (children[i, 11].EndsWith("/") ? children[i, 11] : children[i, 11] + "/") + children[i, 0], ele, conf, recursive, ref folders);
+                        getFilesRecursive(vss, (children[i, 11].EndsWith("/") ? children[i, 11] : children[i, 11] + "/") + children[i, 0], ele, conf, recursive, ref files);
                     }
                 }
             }

@@ -2,20 +2,20 @@ using System;
 using SSWI2.Config;
 using System.Xml;
 using VssFunctions;
-using FileProperties = System.Collections.ArrayList;
+using System.Collections;
 
 namespace SSWI2.RequestHandlers
 {
     /// <summary>
-    /// Returns name, Binary or Text, date, user and note of the latest version, then checkout user
-    /// and working folder when checked out.
+    /// Returns name, Binary or Text, version number, date and note of the latest version, then
+    /// checkout user and working folder when checked out.
     /// </summary>
     public class FilePropertiesHandler : IRequestHandler
     {
         public string Handle(XmlElement ele, SSWIConfig conf)
         {
             string msg = "";
-            FileProperties data = new FileProperties();
+            ArrayList data = new ArrayList();
             string errorMessage = "";
             //Connect to VSS
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
@@ -30,12 +30,12 @@ namespace SSWI2.RequestHandlers
             vss.IsFileBinary(path, ref isBinary);
             data.Add(isBinary ? "Binary" : "Text");
 
-            string[] checkInDate=null;
-            vss.GetLatestVersionInfo(out checkInDate, path, 3);
-            data.Add(checkInDate[0].ToString());
-            string[] checkInUser;
-            vss.GetLatestVersionInfo(out checkInUser, path, 4);
-            data.Add(checkInUser[0]);
+            string[] versionNumber=null;
+            vss.GetLatestVersionInfo(out versionNumber, path, 3);
+            data.Add(versionNumber[0].ToString());
+            string[] versionDate;
+            vss.GetLatestVersionInfo(out versionDate, path, 4);
+            data.Add(versionDate[0]);
             string[] note;
             vss.GetLatestVersionInfo(out note, path, 1);
             data.Add(note[0] == null ? "" : note[0]);

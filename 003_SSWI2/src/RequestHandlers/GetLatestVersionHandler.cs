@@ -45,9 +45,6 @@ namespace SSWI2.RequestHandlers
             string tempDir = SharedFunctions.getTempDirectoryWithToken(username, System.Guid.NewGuid().ToString()) + "\\";
             Directory.CreateDirectory(tempDir);
 
-            //save a copy
-            string sendingDir = tempDir;
-
             long latestFlags = SharedFunctions.IVSSFlags().FlagForceDirYes() + SharedFunctions.IVSSFlags().FlagGetLocalCopyYes();
 
             if (dateFlag == 0)
@@ -108,15 +105,15 @@ namespace SSWI2.RequestHandlers
 
                 if (label.Equals("")  && version==0)
                 {
-                    vss.GetItem(vsspath, ref vsspath2, (int) (int) latestFlags);
+                    vss.GetItem(vsspath, ref vsspath2, (int) latestFlags);
                 }
                 else if (version > 0)
                 {
-                    vss.GetVersionByVersionNumber(vsspath, version, vsspath2, (int) (int) latestFlags, false);
+                    vss.GetVersionByVersionNumber(vsspath, version, vsspath2, (int) latestFlags, false);
                 }
                 else
                 {
-                    vss.GetVersionByLabel(vsspath, label, vsspath2, (int) (int) latestFlags, false);
+                    vss.GetVersionByLabel(vsspath, label, vsspath2, (int) latestFlags, false);
                 }
                 vsspath = vsspath.Substring(0, vsspath.LastIndexOf("/"));
             }
@@ -183,7 +180,7 @@ namespace SSWI2.RequestHandlers
             if (z.FileCount == 0)
             {
                 responseString = ResponseWriter.writeResponse("GETLATESTVERSION", false, "", "0", "");
-                vss.clearFolder(sendingDir, false);
+                vss.clearFolder(tempDir, false);
                 LoginHandler.logout(vss);
                 return responseString;
             }
@@ -215,7 +212,7 @@ namespace SSWI2.RequestHandlers
 
             //delete tempDir
             LoginHandler.logout(vss);
-            vss.clearFolder(sendingDir, false);
+            vss.clearFolder(tempDir, false);
             return responseString;
         }
 

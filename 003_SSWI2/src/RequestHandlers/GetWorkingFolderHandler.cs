@@ -42,7 +42,7 @@ namespace SSWI2.RequestHandlers
             }
             else
             {
-                responseString = ResponseWriter.writeResponse("GETWORKINGFOLDER", true, "" + rc + "", "");
+                responseString = ResponseWriter.writeResponse("GETWORKINGFOLDER", true, rc, "");
             }
             LoginHandler.logout(vss);
             return responseString;

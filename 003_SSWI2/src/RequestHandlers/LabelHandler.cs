@@ -13,22 +13,21 @@ namespace SSWI2.RequestHandlers
     {
         public string Handle(XmlElement ele, SSWIConfig conf)
         {
-            string responseString = "";
             LANLENORFunctions vss = LoginHandler.login(conf, ele);
             if (vss == null)
                 return ResponseWriter.writeResponse("ADDLABEL", true, "Unable to login", "");
 
             //read Vss Source Path
             string vsspath = ele.SelectNodes("Value").Item(3).InnerText;
-            string shortComment = ele.SelectNodes("Value").Item(4).InnerText;
-            string longComment = ele.SelectNodes("Value").Item(5).InnerText;
+            string label = ele.SelectNodes("Value").Item(4).InnerText;
+            string comment = ele.SelectNodes("Value").Item(5).InnerText;
 
             string result = "";
             if (vsspath.IndexOf(";") != -1)
             {
                 for (int i = 0; i < vsspath.Split(';').Length; i++)
                 {
-                    result = vss.LabelItem(vsspath.Split(';')[i], shortComment, longComment);
+                    result = vss.LabelItem(vsspath.Split(';')[i], label, comment);
                     if (!result.Equals(""))
                     {
                         break;
@@ -37,7 +36,7 @@ namespace SSWI2.RequestHandlers
             }
             else
             {
-                result = vss.LabelItem(vsspath, shortComment, longComment);
+                result = vss.LabelItem(vsspath, label, comment);
             }
 
             LoginHandler.logout(vss);

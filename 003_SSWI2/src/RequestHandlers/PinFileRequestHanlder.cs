@@ -47,7 +47,7 @@ namespace SSWI2.RequestHandlers
             }
             else
             {
-                responseString = ResponseWriter.writeResponse("PINFILE", true, "" + retString + "", "");
+                responseString = ResponseWriter.writeResponse("PINFILE", true, retString, "");
             }
             return responseString;
         }

@@ -66,15 +66,15 @@ namespace SSWI2.RequestHandlers
                     string version = dirData[i,2];
                     string shared = dirData[i,9];
 
-                    string chkInUser = dirData[i,0];
+                    string itemName = dirData[i,0];
 
                     //url encode stuff
 
-                    chkInUser = HttpUtility.UrlEncode(chkInUser);
+                    itemName = HttpUtility.UrlEncode(itemName);
                     name = HttpUtility.UrlEncode(name);
                     user = HttpUtility.UrlEncode(user);
 				
-                    retArgs.Add(HttpUtility.UrlEncode("<NAME>" + chkInUser + "</NAME><PATH>" + name + "</PATH><USER>" +user + "</USER><FOLDER>" + folder + "</FOLDER><VERSION>"+version+"</VERSION><SHARED>" + shared + "</SHARED><WF>" + wf + "</WF><PINNED>" + (dirData[i,10] != null && dirData[i,10] == "PINNED"?"1":"") + "</PINNED>"));
+                    retArgs.Add(HttpUtility.UrlEncode("<NAME>" + itemName + "</NAME><PATH>" + name + "</PATH><USER>" +user + "</USER><FOLDER>" + folder + "</FOLDER><VERSION>"+version+"</VERSION><SHARED>" + shared + "</SHARED><WF>" + wf + "</WF><PINNED>" + (dirData[i,10] != null && dirData[i,10] == "PINNED"?"1":"") + "</PINNED>"));
                 }
             }
             LoginHandler.logout(vss);

@@ -22,7 +22,6 @@ namespace SSWI2.RequestHandlers
                 return ResponseWriter.writeResponse("PROJECTHISTORY", true, "Unable to login", "");
             string vsspath = ele.SelectNodes("Value").Item(3).InnerText;
 
-            string tempDir = System.Guid.NewGuid().ToString();
             string[,] history = null;
             int flags = (int) SharedFunctions.IVSSFlags().FlagIncludeFileHistoryYes() + (int) SharedFunctions.IVSSFlags().FlagRecursiveNo();
             vss.GetHistory(out history, vsspath, flags);

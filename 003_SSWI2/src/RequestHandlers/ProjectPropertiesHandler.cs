@@ -47,14 +47,14 @@ namespace SSWI2.RequestHandlers
             retArgs.Add(numFiles.ToString());
             retArgs.Add(numDirs.ToString());
 
-            string[] fileData;
-            vss.GetLatestVersionInfo(out fileData, vsspath, 3);
+            string[] versionData;
+            vss.GetLatestVersionInfo(out versionData, vsspath, 3);
 
-            retArgs.Add(fileData[0].ToString());
+            retArgs.Add(versionData[0].ToString());
 
-            string[] verData;
-            vss.GetLatestVersionInfo(out verData, vsspath, 4);
-            retArgs.Add(verData[0]);
+            string[] dateData;
+            vss.GetLatestVersionInfo(out dateData, vsspath, 4);
+            retArgs.Add(dateData[0]);
 
             string[] commentData;
             vss.GetLatestVersionInfo(out commentData, vsspath, 1);
@@ -79,7 +79,7 @@ namespace SSWI2.RequestHandlers
             }
             else
             {
-                responseString = ResponseWriter.writeResponse("PROJECTPROPERTIESDATA", true, "" + err + "","");
+                responseString = ResponseWriter.writeResponse("PROJECTPROPERTIESDATA", true, err,"");
             }
             return responseString;
         }

@@ -51,13 +51,13 @@ namespace SSWI2.RequestHandlers
                     {
                         wf = "[NOT SET]";
                     }
-                    string chkinName = dirData[i,0];
+                    string projectName = dirData[i,0];
                     //url encode stuff
-                    chkinName = HttpUtility.UrlEncode(chkinName);
+                    projectName = HttpUtility.UrlEncode(projectName);
                     name = HttpUtility.UrlEncode(name);
                     wf = HttpUtility.UrlEncode(wf);
 				
-                    retArgs.Add(HttpUtility.UrlEncode("<NAME>" + chkinName + "</NAME><PATH>" + name + "</PATH><WORKINGFOLDER>" + wf + "</WORKINGFOLDER>"));
+                    retArgs.Add(HttpUtility.UrlEncode("<NAME>" + projectName + "</NAME><PATH>" + name + "</PATH><WORKINGFOLDER>" + wf + "</WORKINGFOLDER>"));
                 }
             }
             LoginHandler.logout(vss);

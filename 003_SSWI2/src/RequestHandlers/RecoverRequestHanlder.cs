@@ -46,7 +46,7 @@ namespace SSWI2.RequestHandlers
             }
             else
             {
-                responseString = ResponseWriter.writeResponse("RECOVERITEM", true, "" + recoverErr + "", "");
+                responseString = ResponseWriter.writeResponse("RECOVERITEM", true, recoverErr, "");
             }
             return responseString;
         }

@@ -24,7 +24,7 @@ namespace SSWI2.RequestHandlers
 			string result = "";
 			for(int i=0;i<itemPath.Split('|').Length;i++)
 			{
-				result = vssAccess.UnCheckOutItem(itemPath.Split('|')[i].ToString(), "" , 0);
+				result = vssAccess.UnCheckOutItem(itemPath.Split('|')[i], "" , 0);
 				if(!result.Equals(""))
 					break;
 			}

@@ -19,7 +19,6 @@ namespace SSWI2.RequestHandlers
 		public string Handle(XmlElement ele, SSWIConfig conf) 
 		{
 			string resp = "";
-			ArrayList items = new ArrayList();
 
 			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
 			if (vssAccess == null)

@@ -21,34 +21,34 @@ namespace SSWI2.RequestHandlers
 		public string Handle(XmlElement ele, SSWIConfig conf) 
 		{
 			string resp = "";
-			VssFunctions.LANLENORFunctions vAccess = LoginHandler.login( conf, ele );
-			if (vAccess == null)
+			VssFunctions.LANLENORFunctions vssAccess = LoginHandler.login( conf, ele );
+			if (vssAccess == null)
 				return ResponseWriter.writeResponse("UPLOADZIP", true, "Unable to login", "");
 			string dirPath = ele.SelectNodes("Value")[3].InnerText;
 			string zipData = ele.SelectNodes("Value")[4].InnerText;
-			Zip zp = new Zip();
+			Zip zip = new Zip();
 			Byte[] data = SharedFunctions.Base64DecodeToByteA(zipData);
-			zp.SetZipData(data, 0, data.Length);
-			string tk = System.Guid.NewGuid().ToString();
-			zp.ExtractToPath = SharedFunctions.getTempDirectoryWithToken(LoginHandler.getUsername(conf, ele), tk);
-			zp.Scan();
-			string basePath = Path.GetFullPath(zp.ExtractToPath);
+			zip.SetZipData(data, 0, data.Length);
+			string token = System.Guid.NewGuid().ToString();
+			zip.ExtractToPath = SharedFunctions.getTempDirectoryWithToken(LoginHandler.getUsername(conf, ele), token);
+			zip.Scan();
+			string basePath = Path.GetFullPath(zip.ExtractToPath);
 			if(!basePath.EndsWith(Path.DirectorySeparatorChar.ToString()))
 				basePath += Path.DirectorySeparatorChar;
-			for(int i=0;i<zp.FileCount;i++)
+			for(int i=0;i<zip.FileCount;i++)
 			{
-				zp.FileDecompressedName[i] = HttpUtility.UrlDecode(zp.FileDecompressedName[i]);
-				if(!isInsideFolder(basePath, zp.FileDecompressedName[i]))
+				zip.FileDecompressedName[i] = HttpUtility.UrlDecode(zip.FileDecompressedName[i]);
+				if(!isInsideFolder(basePath, zip.FileDecompressedName[i]))
 				{
-					LoginHandler.logout(vAccess);
+					LoginHandler.logout(vssAccess);
 					return ResponseWriter.writeResponse( "UPLOADZIP", true, "The zip file contains an invalid entry name.", new string[] { "" } );
 				}
 			}
 			
-			zp.ExtractAll();
+			zip.ExtractAll();
 
-			LoginHandler.logout(vAccess);
-			resp = ResponseWriter.writeResponse( "UPLOADZIP", false, "", new string[] { tk } );
+			LoginHandler.logout(vssAccess);
+			resp = ResponseWriter.writeResponse( "UPLOADZIP", false, "", new string[] { token } );
 			return resp;
 		}
 

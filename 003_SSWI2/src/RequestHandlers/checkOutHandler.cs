@@ -5,7 +5,7 @@ using VssFunctions;
 using System.IO;
 using nsoftware.IPWorksZip;
 using System.Web;
-using ReturnData = System.Collections.ArrayList;
+using System.Collections;
 
 namespace SSWI2.RequestHandlers
 {
@@ -49,14 +49,13 @@ namespace SSWI2.RequestHandlers
 
             string data = "";
             string workingDirectory = SharedFunctions.createWorkingFolder(workingFolder, isWindows, LoginHandler.getUsername(conf, ele))+"\\";
-            string workingPath = workingDirectory;
-            if (!isUnderFolder(workingPath, SharedFunctions.getTempDirectory(LoginHandler.getUsername(conf, ele))))
+            if (!isUnderFolder(workingDirectory, SharedFunctions.getTempDirectory(LoginHandler.getUsername(conf, ele))))
             {
                 LoginHandler.logout(vss);
                 return ResponseWriter.writeResponse("CHECKOUT", true, "Invalid folder", "", "");
             }
             // The working folder is emptied first so the zip holds only this checkout.
-            vss.clearFolder(workingPath, true);
+            vss.clearFolder(workingDirectory, true);
             long ivssflags = SharedFunctions.IVSSFlags().FlagForceDirYes()+SharedFunctions.IVSSFlags().FlagGetLocalCopyYes();
             if (timeStamp == 0)
             {
@@ -98,7 +97,7 @@ namespace SSWI2.RequestHandlers
                 // working folder under its last path segment.
                 if (path.IndexOf(';') == -1)
                 {
-                    string workFile = workingDirectory + ((path).Substring(path.LastIndexOf("/") + 1));
+                    string workFile = workingDirectory + (path.Substring(path.LastIndexOf("/") + 1));
                     vss.CheckOutItem(path, workFile, ref data, (int)ivssflags);
                     path = path.Substring(0, path.LastIndexOf("/"));
                 }
@@ -108,7 +107,7 @@ namespace SSWI2.RequestHandlers
                     for (int i = 0; i < path.Split(';').Length; i++)
                     {
                         tmpPath = path.Split(';')[i];
-                        string workFile = workingDirectory + ((tmpPath).Substring(tmpPath.LastIndexOf("/") + 1));
+                        string workFile = workingDirectory + (tmpPath.Substring(tmpPath.LastIndexOf("/") + 1));
                         vss.CheckOutItem(tmpPath, workFile, ref data, (int)ivssflags);
                     }
                     // The parent of the last listed item becomes the base for the records, so the
@@ -120,49 +119,49 @@ namespace SSWI2.RequestHandlers
             string files = "";
             // Pieces joined with "| " keep a leading space, which the Trim below removes before
             // cutting off the working-folder prefix.
-            ReturnData folders = new ReturnData(addDirsRecursive(new DirectoryInfo(workingDirectory)).Split('|'));
-            ReturnData cleanfolders = new ReturnData();
-            foreach (string dirName in folders)
+            ArrayList filePaths = new ArrayList(addDirsRecursive(new DirectoryInfo(workingDirectory)).Split('|'));
+            ArrayList relativePaths = new ArrayList();
+            foreach (string filePath in filePaths)
             {
-                if (!dirName.Equals(""))
+                if (!filePath.Equals(""))
                 {
                     if (files.Length != 0)
                     {
                         files += "| ";
                     }
-                    files += dirName;
-                    // cleanfolders keeps the order of the zip's file list, so cleanfolders[i]
+                    files += filePath;
+                    // relativePaths keeps the order of the zip's file list, so relativePaths[i]
                     // names zip entry i.
-                    cleanfolders.Add(dirName.Trim().Substring(workingDirectory.Length));
+                    relativePaths.Add(filePath.Trim().Substring(workingDirectory.Length));
                 }
             }
             zip.IncludeFiles(files);
 
             string data2 = "";
-            foreach (string dirName in cleanfolders)
+            foreach (string relativePath in relativePaths)
             {
                 if (data2 != "")
                 {
                     data2 += "{SSWIDELIM}";
                 }
-                data2 += getFileData(path, dirName, vss, ele, conf, isWindows);
+                data2 += getFileData(path, relativePath, vss, ele, conf, isWindows);
             }
 
             // With no files gathered, "0" is returned and no archive is written.
             if (zip.FileCount == 0)
             {
                 returnMessage = ResponseWriter.writeResponse("CHECKOUT", false, "", "0", "");
-                vss.clearFolder(workingPath, false);
+                vss.clearFolder(workingDirectory, false);
                 LoginHandler.logout(vss);
                 return returnMessage;
             }
             for (int i = 0; i < zip.FileCount; i++)
             {
-                zip.FileCompressedName[i] = SharedFunctions.encodeFileName(cleanfolders[i].ToString());
+                zip.FileCompressedName[i] = SharedFunctions.encodeFileName(relativePaths[i].ToString());
 
                 // Bit 1 is the read-only attribute; when readOnly is set it is cleared in the
                 // archive.
-                if (readOnly == true && (zip.FileAttributes[i] & 1) != 0)
+                if (readOnly && (zip.FileAttributes[i] & 1) != 0)
                 {
                     zip.FileAttributes[i]-=1;
                 }
@@ -175,7 +174,7 @@ namespace SSWI2.RequestHandlers
             string dataZip = SharedFunctions.getZipData(workingDirectory + "\\" + zipFile);
 
             returnMessage = ResponseWriter.writeResponse("CHECKOUT", false, "", dataZip, data2);
-            vss.clearFolder(workingPath, false);
+            vss.clearFolder(workingDirectory, false);
             LoginHandler.logout(vss);
             return returnMessage;
         }
@@ -186,44 +185,44 @@ namespace SSWI2.RequestHandlers
         private string getFileData(string vsspath, string relItem, LANLENORFunctions vss, XmlElement ele, SSWIConfig conf, Boolean isWindows)
         {
             string path = vsspath + "/" + relItem;
-            string[] children = null;
+            string[] itemData = null;
             string token = Guid.NewGuid().ToString();
 
-            vss.GetItemData(path, 0, false, ref children, (SharedFunctions.getTempDirectory(LoginHandler.getUsername(conf, ele)) + "\\" + token + "\\"));
+            vss.GetItemData(path, 0, false, ref itemData, (SharedFunctions.getTempDirectory(LoginHandler.getUsername(conf, ele)) + "\\" + token + "\\"));
 
-            if (children[1] == "1")
+            if (itemData[1] == "1")
             {
-                string parent = "";
-                if (children[11].EndsWith("/"))
+                string itemPath = "";
+                if (itemData[11].EndsWith("/"))
                 {
-                    parent = children[11] + children[0];
+                    itemPath = itemData[11] + itemData[0];
                 }
                 else
                 {
-                    parent = children[11] + "/" + children[0];
+                    itemPath = itemData[11] + "/" + itemData[0];
                 }
-                string user = children[6];
+                string user = itemData[6];
                 string folder = "";
                 
-                folder = children[4];
+                folder = itemData[4];
                 if (user != null && user.Length > 0 && folder.ToLower().StartsWith(SharedFunctions.getTempDirectory(user).ToLower()))
                 {
-                    folder = SharedFunctions.transformWorkingFolder(children[4], user);
+                    folder = SharedFunctions.transformWorkingFolder(itemData[4], user);
                 }
 
-                string version = children[2];
-                string shared = children[9];
-                string name = children[0];
+                string version = itemData[2];
+                string shared = itemData[9];
+                string name = itemData[0];
                 string workFolder = "";
-                // The working-folder lookup is skipped when the parent equals the previous call's.
-                if (lastPath.Equals(parent.Substring(0, parent.LastIndexOf("/"))))
+                // The working-folder lookup is skipped when the item's project equals the previous call's.
+                if (lastPath.Equals(itemPath.Substring(0, itemPath.LastIndexOf("/"))))
                 {
                     workFolder = lastWorkingFolder;
                 }
                 else
                 {
-                    vss.GetWorkingFolder(parent.Substring(0, parent.LastIndexOf("/")), ref workFolder, false);
-                    lastPath = parent.Substring(0, parent.LastIndexOf("/"));
+                    vss.GetWorkingFolder(itemPath.Substring(0, itemPath.LastIndexOf("/")), ref workFolder, false);
+                    lastPath = itemPath.Substring(0, itemPath.LastIndexOf("/"));
                     lastWorkingFolder = workFolder;
                 }
                 // Working folders outside the user's temp directory are never reported.
@@ -234,7 +233,7 @@ namespace SSWI2.RequestHandlers
 
                 // The folder is sent only when its style, Windows or not, matches the client's;
                 // otherwise WF is empty.
-                if (!workFolder.Equals("") && isWindows != false && SharedFunctions.isFolderWindows(workFolder, LoginHandler.getUsername(conf, ele)))
+                if (!workFolder.Equals("") && isWindows && SharedFunctions.isFolderWindows(workFolder, LoginHandler.getUsername(conf, ele)))
                 {
                     workFolder = SharedFunctions.transformWorkingFolder(workFolder, LoginHandler.getUsername(conf, ele));
                 }
@@ -247,10 +246,10 @@ namespace SSWI2.RequestHandlers
                     workFolder = "";
                 }
                 name = HttpUtility.UrlEncode(name);
-                parent = HttpUtility.UrlEncode(parent);
+                itemPath = HttpUtility.UrlEncode(itemPath);
                 user = HttpUtility.UrlEncode(user);
                 workFolder = HttpUtility.UrlEncode(workFolder);
-                return HttpUtility.UrlEncode("<NAME>" + name + "</NAME><PATH>" + parent + "</PATH><USER>" + user + "</USER><FOLDER>" + folder + "</FOLDER><VERSION>" + version + "</VERSION><SHARED>" + shared + "</SHARED><WF>"+workFolder+"</WF><PINNED></PINNED>");
+                return HttpUtility.UrlEncode("<NAME>" + name + "</NAME><PATH>" + itemPath + "</PATH><USER>" + user + "</USER><FOLDER>" + folder + "</FOLDER><VERSION>" + version + "</VERSION><SHARED>" + shared + "</SHARED><WF>"+workFolder+"</WF><PINNED></PINNED>");
             }
             return "";
         }

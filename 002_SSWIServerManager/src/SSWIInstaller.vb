@@ -191,7 +191,6 @@ Public Class SSWIInstaller
     ''' </summary>
     Private Function getWebCount() As Int32
         Dim entIIS As New DirectoryEntry("IIS://localhost/W3SVC")
-        Dim count As Int32 = 1
         For Each entWeb As DirectoryEntry In entIIS.Children
             If entWeb.SchemaClassName = "IIsWebServer" Then
                 getWebCount += 1
@@ -282,9 +281,9 @@ Public Class SSWIInstaller
         For Each fi As FileInfo In New DirectoryInfo(path).GetFiles()
             Try
                 If (fi.Attributes And FileAttributes.ReadOnly) <> 0 Then
-                    ' The check above ensures ReadOnly (value 1) is set, so subtracting 1 clears
-                    ' just that flag.
-                    fi.Attributes -= 1
+                    ' The check above ensures ReadOnly is set, so subtracting it clears just that
+                    ' flag.
+                    fi.Attributes -= FileAttributes.ReadOnly
                     fi.Delete()
                 End If
             Catch ex As Exception

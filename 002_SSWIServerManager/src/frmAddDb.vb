@@ -17,7 +17,7 @@ Public Class frmAddDb
     ''' keep their earlier values.
     ''' </summary>
     Public DataBaseName As String
-    Public DataBaseDire As String
+    Public DataBasePath As String
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
 
@@ -34,7 +34,7 @@ Public Class frmAddDb
                MsgBoxStyle.OKOnly, "Error...")
         Else
             DataBaseName = txtDbName.Text
-            DataBaseDire = txtDbDir.Text
+            DataBasePath = txtDbDir.Text
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If

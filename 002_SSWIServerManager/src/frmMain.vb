@@ -288,12 +288,12 @@ Public Class frmMain
 
             ' A database counts as a duplicate only when both name and path match. The same name
             ' with another path is accepted.
-            If lstVSSDBs.Items.Contains(add.DataBaseName & " - " & add.DataBaseDire) Then
+            If lstVSSDBs.Items.Contains(add.DataBaseName & " - " & add.DataBasePath) Then
                 MsgBox("This database allready exists. Please choose another.", MsgBoxStyle.Information, "Error...")
                 Exit Sub
             End If
 
-            config._repositories.Add(New SSWIRepository(add.DataBaseDire, add.DataBaseName))
+            config._repositories.Add(New SSWIRepository(add.DataBasePath, add.DataBaseName))
             saveConfig()
             loadConfig()
             formatDialog()

@@ -690,7 +690,7 @@ namespace VssFunctions
 							if (VSS_Item.Checkouts.Count > 1) // Multiple users
 							{
 								// my user has the multi checked out file
-								if (VSS_Item.IsCheckedOut == 2)
+								if (VSS_Item.IsCheckedOut == new GarteRen.GarteRen().FlagCheckedOutMe())
 									data[i] = VSS_Database.Username + "...";
 								else
 									data[i] = VSS_Checkout.Username + "...";
@@ -952,7 +952,7 @@ namespace VssFunctions
 									if (VSS_Item.Checkouts.Count > 1) // Multiple users
 									{
 										// my user has the multi checked out file
-										if (VSS_Item.IsCheckedOut == 2)
+										if (VSS_Item.IsCheckedOut == new GarteRen.GarteRen().FlagCheckedOutMe())
 											Children[cnt,recordsize] = VSS_Database.Username + "...";
 										else
 											Children[cnt,recordsize] = VSS_Checkout.Username + "...";

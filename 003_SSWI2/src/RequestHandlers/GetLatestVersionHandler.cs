@@ -194,7 +194,7 @@ namespace SSWI2.RequestHandlers
                 //if the request says so, clear the RO att. of the zip entry
                 if (readOnlyAsAttribute)
                 {
-                    if ((z.FileAttributes[i] & 1) != 0)
+                    if ((z.FileAttributes[i] & (int)FileAttributes.ReadOnly) != 0)
                     {
                         z.FileAttributes[i]--;
                     }

@@ -161,9 +161,9 @@ namespace SSWI2.RequestHandlers
 
                 // Bit 1 is the read-only attribute; when readOnly is set it is cleared in the
                 // archive.
-                if (readOnly && (zip.FileAttributes[i] & 1) != 0)
+                if (readOnly && (zip.FileAttributes[i] & (int)FileAttributes.ReadOnly) != 0)
                 {
-                    zip.FileAttributes[i]-=1;
+                    zip.FileAttributes[i] -= (int)FileAttributes.ReadOnly;
                 }
             }
 
